@@ -1,0 +1,97 @@
+' Stand-in for the maker's BLData60 library (base data classes and the catalog index), which
+' can't be had. Only the members that AccountReceivable calls are here.
+Imports System.Data.OleDb
+Imports System.Data.SqlClient
+
+Namespace BLData60
+    Public Class BNHEnumData
+        ' Lined up with ZENLETECEnumData: the collections copy and compare one as the other.
+        Public Enum BNHDatabeseIOMethod
+            IO_Store_Procedures = 0
+            IO_SQLString = 1
+        End Enum
+    End Class
+
+    Public Class ZENLETECEnumData
+        Public Enum ZENLETECDatabeseIOMethod
+            LocalAccess2000 = 0
+            SQLServer2000 = 1
+        End Enum
+    End Class
+
+    Public Class BNHBaseDataClass
+        Public Property DBWork() As SqlConnection
+        Public Property ACCWork() As OleDbConnection
+        Public Property DataIOMethod() As BNHEnumData.BNHDatabeseIOMethod
+        Public Property TableName() As String
+        Public Property Title() As String
+        Public Overridable Function Load() As Boolean
+        End Function
+        Public Overridable Function Load(ByRef IsAccess As Boolean) As Boolean
+        End Function
+        Public Overridable Function Save() As Boolean
+        End Function
+        Public Overridable Function Save(ByRef IsAccess As Boolean) As Boolean
+        End Function
+        Public Overridable Function Delete() As Boolean
+        End Function
+        Public Overridable Function Delete(ByRef IsAccess As Boolean) As Boolean
+        End Function
+    End Class
+
+    Public Class ZENLETECBaseDataClass
+        Public Property DBWork() As SqlConnection
+        Public Property ACCWork() As OleDbConnection
+        Public Property DataIOMethod() As ZENLETECEnumData.ZENLETECDatabeseIOMethod
+        Public Property TableName() As String
+        Public Property Title() As String
+        Public Overridable Function Load() As Boolean
+        End Function
+        Public Overridable Function Load(ByRef IsAccess As Boolean) As Boolean
+        End Function
+        Public Overridable Function Save() As Boolean
+        End Function
+        Public Overridable Function Save(ByRef IsAccess As Boolean) As Boolean
+        End Function
+        Public Overridable Function Delete() As Boolean
+        End Function
+        Public Overridable Function Delete(ByRef IsAccess As Boolean) As Boolean
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' One row (ID, Ten) of a catalog table, loaded through TableName & "_Load".
+    ''' </summary>
+    Public Class BLIndex
+        Inherits BNHBaseDataClass
+        Public Property ID() As Integer
+        Public Property Ten() As String = ""
+        Public Sub New(ByVal Table As String)
+            TableName = Table
+        End Sub
+        Public Overrides Function Load() As Boolean
+            Dim cm As New SqlCommand(TableName & "_Load", DBWork)
+            cm.CommandType = CommandType.StoredProcedure
+            cm.Parameters.AddWithValue("@mvarID", ID)
+            Using rd As SqlDataReader = cm.ExecuteReader
+                If rd.Read Then
+                    ID = rd.GetValue(0)
+                    Ten = IIf(rd.IsDBNull(1), "", rd.GetValue(1))
+                End If
+            End Using
+            Return True
+        End Function
+        Public Overrides Function Load(ByRef IsAccess As Boolean) As Boolean
+            Dim cm As New OleDbCommand(TableName & "_Load", ACCWork)
+            cm.CommandType = CommandType.StoredProcedure
+            cm.Parameters.AddWithValue("@mvarID", ID)
+            Using rd As OleDbDataReader = cm.ExecuteReader
+                If rd.Read Then
+                    ID = rd.GetValue(0)
+                    Ten = IIf(rd.IsDBNull(1), "", rd.GetValue(1))
+                End If
+            End Using
+            Return True
+        End Function
+    End Class
+End Namespace
