@@ -230,3 +230,10 @@ CREATE FUNCTION DATA_ARTranferTracer_Delete_ByParent(mvarParent int) RETURNS voi
     DELETE FROM DATA_ARTranferTracer WHERE Parent = mvarParent $$ LANGUAGE sql;
 CREATE FUNCTION DATA_ARTranferTracer_LastTransfer() RETURNS timestamp AS $$
     SELECT max(NgayThang) FROM DATA_ARTranferTracer $$ LANGUAGE sql;
+
+-- The balance (Debit - Credit over its lines) of the account of a front-office company or agent;
+-- 0 when there is none.
+CREATE FUNCTION DATA_ARAcountName_GetBalance_ByParentMe(mvarParentMe int) RETURNS double precision AS $$
+    SELECT coalesce(sum(d.Debit - d.Credit), 0)
+    FROM DATA_ARAcountName a JOIN DATA_ARDetails d ON d.AccountName = a.ID
+    WHERE a.ParentMe = mvarParentMe $$ LANGUAGE sql;

@@ -637,10 +637,14 @@ Public Class BARAcountName
         myOleDbConnect.Parameters.AddWithValue("@mvarTGTN", mvarTGTN)
         myOleDbConnect.Parameters.AddWithValue("@mvarStatus", mvarStatus)
         myOleDbConnect.Parameters.AddWithValue("@mvarFlagType", mvarFlagType)
-        ' Unlike the SQL Server path, this always sends NguoiDung2 as it stands, even on insert.
-        ' Only TGTN2 is stamped for a new row.
-        myOleDbConnect.Parameters.AddWithValue("@mvarNguoiDung2", mvarNguoiDung2.ID)
-        If mvarID = 0 Then Call BSHotelSercurity.BSHSubFunctions.GetServeDate(mvarTGTN2, Me.DBWork)
+        ' As on the SQL Server path, the creator is taken from NguoiDung on insert and TGTN2 is
+        ' stamped for a new row.
+        If mvarID = 0 Then
+            myOleDbConnect.Parameters.AddWithValue("@mvarNguoiDung2", mvarNguoiDung.ID)
+            Call BSHotelSercurity.BSHSubFunctions.GetServeDate(mvarTGTN2, Me.DBWork)
+        Else
+            myOleDbConnect.Parameters.AddWithValue("@mvarNguoiDung2", mvarNguoiDung2.ID)
+        End If
         myOleDbConnect.Parameters.AddWithValue("@mvarTGTN2", mvarTGTN2)
         myOleDbConnect.Parameters.AddWithValue("@mvarCode", mvarCode)
         myOleDbConnect.Parameters.AddWithValue("@mvarCode1", mvarCode1)
@@ -698,8 +702,9 @@ Public Class BARAcountName
 
     Public Function Copy(Optional ByVal IsAccess As Boolean = False, Optional ByVal IsSave As Boolean = False) As BARAcountName
         Try
-            Copy = New BARAcountName
-            Copy = Me
+            Copy = MemberwiseClone()
+            mvarCount += 1
+            Copy.mvarCountMe = mvarCount
             Copy.ID = 0
             If IsSave Then
                 If Not IsAccess Then
@@ -825,8 +830,7 @@ Public Class BARAcountName
             AccountSumary.AccountName = mvarAccountName
             AccountSumary.AccountNumber = mvarAccountNumber
             AccountSumary.Address = mvarARAdress1
-            ' The summary starts with a zero balance; mvarBalance is not carried over.
-            AccountSumary.Balance = 0
+            AccountSumary.Balance = mvarBalance
             AccountSumary.ContactPerson = mvarContact
             AccountSumary.CreditLimit = mvarCreditLimit
             AccountSumary.Currency = mvarAccountCurrentcy.Ten
@@ -898,6 +902,19 @@ Public Class BARAcountName
     ' Tra ve so du'
     '==============================
     Public Shared Function GetBalance(ByRef DBW As Data.SqlClient.SqlConnection, ByVal nIDComAgent As Integer) As Double
+        Dim myDBWCommand As New Data.SqlClient.SqlCommand
+        Try
+            Dim strProc As String
+            strProc = "DATA_ARAcountName_GetBalance_ByParentMe"
+            myDBWCommand.CommandText = strProc
+            myDBWCommand.Connection = DBW
+            myDBWCommand.Parameters.AddWithValue("@mvarParentMe", nIDComAgent)
+            myDBWCommand.CommandType = CommandType.StoredProcedure
+            GetBalance = myDBWCommand.ExecuteScalar
+            myDBWCommand = Nothing
+            Return GetBalance
+        Catch ex As Exception
+        End Try
     End Function
 
 #End Region

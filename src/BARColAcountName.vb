@@ -533,8 +533,8 @@ Public Class BARColAcountName
         Try
             For Each objAccountName As BARAcountName In Me
                 objAccountName.Delete(IsAccess)
-                Remove(objAccountName)
             Next
+            RemoveAll()
             Delete = True
         Catch ex As Exception
             MessageBox.Show(ex.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)

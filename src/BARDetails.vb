@@ -36,10 +36,10 @@ Public Class BARDetails
         Deactive = 1
     End Enum
     ''' <summary>
-    ''' ShowTypeCode uses these letters for every type except Payment.
+    ''' ShowTypeCode shows each type by these letters.
     ''' </summary>
     Public Const ADJ_FROM_FO As String = "F"
-    Public Const ADJ_PAYMENT As String = "T"
+    Public Const ADJ_PAYMENT As String = "P"
     Public Const ADJ_COMPRESS As String = "C"
     Public Const ADJ_TRANSFER As String = "T"
     Public Const ADJ_ADJUSTMENT As String = "A"
@@ -254,29 +254,21 @@ Public Class BARDetails
     End Property
     Public ReadOnly Property ShowAmountActivity() As Double
         Get
-            ' When both Debit and Credit are nonzero, Credit wins and is shown negative. For
-            ' example, Debit 100 and Credit 40 gives -40, Debit 100 and Credit 0 gives 100,
-            ' and both zero gives 0.
-            ShowAmountActivity = 0
-            If mvarDebit <> 0 Then
-                ShowAmountActivity = mvarDebit
-            End If
-            If mvarCredit <> 0 Then
-                ShowAmountActivity = -mvarCredit
-            End If
+            ' The line's signed amount. For example, Debit 100 and Credit 40 gives 60, Debit
+            ' 100 and Credit 0 gives 100, and Credit 40 alone gives -40.
+            ShowAmountActivity = mvarDebit - mvarCredit
         End Get
     End Property
     Public ReadOnly Property ShowTypeCode() As String
         Get
-            ' Payment is shown as the literal "P" instead of a constant. A type code outside
-            ' the enum, such as one read from the database, returns Nothing.
+            ' A type code outside the enum, such as one read from the database, returns Nothing.
             Select Case mvarTypeCode
                 Case TypeCodeDetails.Adjustment
                     Return ADJ_ADJUSTMENT
                 Case TypeCodeDetails.Compress
                     Return ADJ_COMPRESS
                 Case TypeCodeDetails.Payment
-                    Return "P"
+                    Return ADJ_PAYMENT
                 Case TypeCodeDetails.Transfer
                     Return ADJ_TRANSFER
                 Case TypeCodeDetails.TransferFromFO
@@ -800,6 +792,7 @@ Public Class BARDetails
                 Next
             Else
                 Lvs = Lv
+                XXObj = Lvs.ListView
             End If
             With Lvs
                 ' Tag holds this object so the caller can get it back from a selected row.
@@ -877,6 +870,7 @@ Public Class BARDetails
                 Lvs = XXObj.Items(nPos)
             Else
                 Lvs = Lv
+                XXObj = Lvs.ListView
             End If
             With Lvs
                 .Tag = Me
@@ -943,8 +937,9 @@ Public Class BARDetails
 
     Public Function Copy(Optional ByVal IsAccess As Boolean = False, Optional ByVal IsSave As Boolean = False) As BARDetails
         Try
-            Copy = New BARDetails
-            Copy = Me
+            Copy = MemberwiseClone()
+            mvarCount = mvarCount + 1
+            Copy.mvarCountMe = mvarCount
             ' ID 0 makes the Save below take the insert path.
             Copy.ID = 0
             ' When IsSave is set, IsAccess picks the SQL Server or the Access overload.

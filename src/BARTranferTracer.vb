@@ -462,8 +462,9 @@ Public Class BARTranferTracer
     Public Overloads Function Copy(Optional ByVal IsAccess As Boolean = False, Optional ByVal IsSave As Boolean = False) As BARTranferTracer
 
         Try
-            Copy = New BARTranferTracer
-            Copy = Me
+            Copy = MemberwiseClone()
+            mvarCount = mvarCount + 1
+            Copy.mvarCountMe = mvarCount
             ' Setting the ID to 0 makes the following Save take the insert branch.
             Copy.ID = 0
             If IsSave Then
@@ -596,9 +597,9 @@ Public Class BARTranferTracer
                     End If
 
                 Catch ex As Exception
-                    ' This assigns myVal, not dValue. When the query fails, dValue keeps its
-                    ' incoming value and the function still returns True.
-                    myVal = #1/1/1900#
+                    ' When the query fails, dValue is set to the minimum date and the function
+                    ' still returns True.
+                    dValue = #1/1/1900#
                 End Try
             End With
             myCom = Nothing

@@ -41,8 +41,14 @@ Public Class TdsReader
         mPos += BitConverter.ToInt32(mData, mPos)
     End Sub
 
+    ' A procedure sent by its number (0xFFFF, then the number) gives Nothing.
     Public Function ReadUsVarChar() As String
-        Return Encoding.Unicode.GetString(ReadBytes(ReadUInt16() * 2))
+        Dim length As Integer = ReadUInt16()
+        If length = &HFFFF Then
+            ReadUInt16()
+            Return Nothing
+        End If
+        Return Encoding.Unicode.GetString(ReadBytes(length * 2))
     End Function
 
     Public Function ReadBVarChar() As String

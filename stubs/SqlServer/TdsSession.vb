@@ -1,6 +1,7 @@
 ' Stand-in for SQL Server: one client connection. Reads TDS messages, hands the work to PostgreSQL
 ' and writes the answers as TDS tokens.
 Imports System.Net.Sockets
+Imports System.Text.RegularExpressions
 
 Public Class TdsSession
     Private Const PacketSize As Integer = 4096
@@ -119,33 +120,45 @@ Public Class TdsSession
 
     ' Name(@a, @b, ...) runs as SELECT * FROM name(a => $1, b => $2, ...). OUTPUT parameters are the
     ' function's INOUT parameters: they come back as RETURNVALUE tokens from the result row.
+    ' sp_executesql comes by its number instead of a name: @stmt, @params, then the values.
     Private Sub RunProcedure(ByVal r As TdsReader)
         r.SkipAllHeaders()
         Dim name As String = r.ReadUsVarChar()
         r.ReadUInt16()
+        Dim names As New List(Of String)
         Dim outputs As New List(Of String)
-        Dim args As New List(Of String)
+        Dim values As New List(Of Object)
+        While Not r.AtEnd
+            names.Add(r.ReadBVarChar())
+            If (r.ReadByte() And &H1) <> 0 Then outputs.Add(names(names.Count - 1))
+            values.Add(r.ReadTypedValue())
+        End While
         Using cmd As New NpgsqlCommand()
-            While Not r.AtEnd
-                Dim param As String = r.ReadBVarChar()
-                Dim status As Byte = r.ReadByte()
-                Dim value As Object = r.ReadTypedValue()
-                Dim argName As String = QuoteName(param.TrimStart("@"c))
-                If (status And &H1) <> 0 Then outputs.Add(param)
-                If value Is DBNull.Value Then
-                    args.Add(argName & " => NULL")
-                Else
-                    cmd.Parameters.Add(New NpgsqlParameter With {.Value = value})
-                    args.Add(argName & " => $" & cmd.Parameters.Count)
-                End If
-            End While
-            cmd.CommandText = "SELECT * FROM " & QuoteName(name) & "(" & String.Join(", ", args) & ")"
+            If name Is Nothing Then
+                For i As Integer = 2 To values.Count - 1
+                    cmd.Parameters.Add(New NpgsqlParameter With {.Value = values(i)})
+                Next
+                cmd.CommandText = Regex.Replace(CStr(values(0)), "@\w+",
+                    Function(m) "$" & (names.FindIndex(2, Function(n) String.Equals(n, m.Value, StringComparison.OrdinalIgnoreCase)) - 1))
+            Else
+                Dim args As New List(Of String)
+                For i As Integer = 0 To values.Count - 1
+                    Dim argName As String = QuoteName(names(i).TrimStart("@"c))
+                    If values(i) Is DBNull.Value Then
+                        args.Add(argName & " => NULL")
+                    Else
+                        cmd.Parameters.Add(New NpgsqlParameter With {.Value = values(i)})
+                        args.Add(argName & " => $" & cmd.Parameters.Count)
+                    End If
+                Next
+                cmd.CommandText = "SELECT * FROM " & QuoteName(name) & "(" & String.Join(", ", args) & ")"
+            End If
             cmd.Connection = mPg
             Try
                 Using reader As NpgsqlDataReader = cmd.ExecuteReader()
                     If outputs.Count > 0 Then
                         WriteReturnValues(reader, outputs)
-                    ElseIf Not (reader.FieldCount = 1 AndAlso reader.GetDataTypeName(0) = "void") Then
+                    ElseIf reader.FieldCount > 0 AndAlso Not (reader.FieldCount = 1 AndAlso reader.GetDataTypeName(0) = "void") Then
                         WriteResultSet(reader, &HFF, &H11)
                     End If
                 End Using
