@@ -19,10 +19,14 @@ Namespace BLData60
         End Enum
     End Class
 
-    Public Class BNHBaseDataClass
+    ''' <summary>
+    ''' What BNHBaseDataClass and ZENLETECBaseDataClass share; they differ in their DataIOMethod's
+    ''' enum. Each data class overrides the methods it has: the base has nothing to load or store.
+    ''' </summary>
+    Public Class BaseDataClass(Of TIOMethod)
         Public Property DBWork() As SqlConnection
         Public Property ACCWork() As OleDbConnection
-        Public Property DataIOMethod() As BNHEnumData.BNHDatabeseIOMethod
+        Public Property DataIOMethod() As TIOMethod
         Public Property TableName() As String
         Public Property Title() As String
         Public Overridable Function Load() As Boolean
@@ -39,24 +43,12 @@ Namespace BLData60
         End Function
     End Class
 
+    Public Class BNHBaseDataClass
+        Inherits BaseDataClass(Of BNHEnumData.BNHDatabeseIOMethod)
+    End Class
+
     Public Class ZENLETECBaseDataClass
-        Public Property DBWork() As SqlConnection
-        Public Property ACCWork() As OleDbConnection
-        Public Property DataIOMethod() As ZENLETECEnumData.ZENLETECDatabeseIOMethod
-        Public Property TableName() As String
-        Public Property Title() As String
-        Public Overridable Function Load() As Boolean
-        End Function
-        Public Overridable Function Load(ByRef IsAccess As Boolean) As Boolean
-        End Function
-        Public Overridable Function Save() As Boolean
-        End Function
-        Public Overridable Function Save(ByRef IsAccess As Boolean) As Boolean
-        End Function
-        Public Overridable Function Delete() As Boolean
-        End Function
-        Public Overridable Function Delete(ByRef IsAccess As Boolean) As Boolean
-        End Function
+        Inherits BaseDataClass(Of ZENLETECEnumData.ZENLETECDatabeseIOMethod)
     End Class
 
     ''' <summary>
@@ -70,22 +62,18 @@ Namespace BLData60
             TableName = Table
         End Sub
         Public Overrides Function Load() As Boolean
-            Dim cm As New SqlCommand(TableName & "_Load", DBWork)
-            cm.CommandType = CommandType.StoredProcedure
-            cm.Parameters.AddWithValue("@mvarID", ID)
-            Using rd As SqlDataReader = cm.ExecuteReader
-                If rd.Read Then
-                    ID = rd.GetValue(0)
-                    Ten = IIf(rd.IsDBNull(1), "", rd.GetValue(1))
-                End If
-            End Using
-            Return True
+            Return ReadRow(New SqlCommand(TableName & "_Load", DBWork))
         End Function
         Public Overrides Function Load(ByRef IsAccess As Boolean) As Boolean
-            Dim cm As New OleDbCommand(TableName & "_Load", ACCWork)
+            Return ReadRow(New OleDbCommand(TableName & "_Load", ACCWork))
+        End Function
+        Private Function ReadRow(ByVal cm As Common.DbCommand) As Boolean
             cm.CommandType = CommandType.StoredProcedure
-            cm.Parameters.AddWithValue("@mvarID", ID)
-            Using rd As OleDbDataReader = cm.ExecuteReader
+            Dim param As Common.DbParameter = cm.CreateParameter()
+            param.ParameterName = "@mvarID"
+            param.Value = ID
+            cm.Parameters.Add(param)
+            Using rd As Common.DbDataReader = cm.ExecuteReader
                 If rd.Read Then
                     ID = rd.GetValue(0)
                     Ten = IIf(rd.IsDBNull(1), "", rd.GetValue(1))
