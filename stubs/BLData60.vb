@@ -6,16 +6,17 @@ Imports System.Data.SqlClient
 Namespace BLData60
     Public Class BNHEnumData
         ' Lined up with ZENLETECEnumData: the collections copy and compare one as the other.
+        ' The default (0) is SQL Server on both, so a list left at its default saves there.
         Public Enum BNHDatabeseIOMethod
-            IO_Store_Procedures = 0
-            IO_SQLString = 1
+            IO_SQLString = 0
+            IO_Store_Procedures = 1
         End Enum
     End Class
 
     Public Class ZENLETECEnumData
         Public Enum ZENLETECDatabeseIOMethod
-            LocalAccess2000 = 0
-            SQLServer2000 = 1
+            SQLServer2000 = 0
+            LocalAccess2000 = 1
         End Enum
     End Class
 

@@ -68,6 +68,32 @@ Public Class AccountTests
     End Sub
 
     <Fact>
+    Public Sub ListLoadsAllAndByParentThenSavesAndDeletesAtItsDefaults()
+        Dim parent As Integer = Unique()
+        NewAccount("Hue Heritage", parent).Save()
+        NewAccount("Hoi An Trips", parent).Save()
+        Dim all As New BARColAcountName With {.DBWork = Connection, .Title = Caption}
+        Assert.True(all.LoadAll())
+        Assert.Equal(2, all.FindAllChildrent(parent).Count)
+
+        Dim byParent As New BARColAcountName With {.DBWork = Connection, .Title = Caption}
+        Assert.True(byParent.LoadByParent(parent))
+        Dim combo As New ComboBox
+        Assert.True(byParent.ShowToComboBox(combo))
+        Assert.Equal(2, combo.Items.Count)
+        For Each account As BARAcountName In byParent
+            Assert.Equal("USD", account.AccountCurrentcy.Ten)
+            account.Contact = "checked"
+        Next
+        Assert.True(byParent.Save())
+        Assert.Equal(2, Scalar("SELECT count(*)::int FROM DATA_ARAcountName WHERE Parent = @p0 AND Contact = @p1", parent, "checked"))
+        Assert.True(byParent.Delete())
+        Assert.Equal(0, byParent.Count)
+        Assert.Equal(0, Scalar("SELECT count(*)::int FROM DATA_ARAcountName WHERE Parent = @p0", parent))
+        Assert.Empty(Shown)
+    End Sub
+
+    <Fact>
     Public Sub FrontOfficeChecksByParentMe()
         Dim account As BARAcountName = NewAccount("Blue Sky Agent")
         account.Status = BARAcountName.TypeStatus.BlackList

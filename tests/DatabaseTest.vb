@@ -66,7 +66,6 @@ Public MustInherit Class DatabaseTest
     Protected Function NewAccount(ByVal name As String, Optional ByVal parent As Integer = 0) As BARAcountName
         Dim account As New BARAcountName
         account.DBWork = Connection
-        account.DataIOMethod = BLData60.BNHEnumData.BNHDatabeseIOMethod.IO_SQLString
         account.Title = Caption
         account.AccountName = name
         account.AccountNumber = "N-" & name
@@ -92,7 +91,6 @@ Public MustInherit Class DatabaseTest
     Protected Function NewLine(ByVal account As BARAcountName, ByVal day As Date, ByVal debit As Double, ByVal credit As Double) As BARDetails
         Dim line As New BARDetails
         line.DBWork = Connection
-        line.DataIOMethod = BLData60.BNHEnumData.BNHDatabeseIOMethod.IO_SQLString
         line.Title = Caption
         line.AccountName = account
         line.NguoiDung = account.NguoiDung

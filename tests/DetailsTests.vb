@@ -2,8 +2,7 @@ Public Class DetailsTests
     Inherits DatabaseTest
 
     Private Function NewList() As BARColDetails
-        Return New BARColDetails With {.DBWork = Connection, .Title = Caption,
-            .DataIOMethod = BLData60.BNHEnumData.BNHDatabeseIOMethod.IO_SQLString}
+        Return New BARColDetails With {.DBWork = Connection, .Title = Caption}
     End Function
 
     <Fact>
