@@ -69,32 +69,12 @@ Public Class TdsReader
                 If length = 0 Then Return DBNull.Value
                 Dim value As Byte() = ReadBytes(length)
                 Select Case type
-                    Case &H26
-                        Select Case length
-                            Case 1 : Return CInt(value(0))
-                            Case 2 : Return CInt(BitConverter.ToInt16(value, 0))
-                            Case 4 : Return BitConverter.ToInt32(value, 0)
-                            Case Else : Return BitConverter.ToInt64(value, 0)
-                        End Select
-                    Case &H6D
-                        If length = 4 Then Return CDbl(BitConverter.ToSingle(value, 0))
-                        Return BitConverter.ToDouble(value, 0)
-                    Case &H68
-                        Return value(0) <> 0
-                    Case Else
-                        If length = 4 Then Return BaseDate.AddDays(BitConverter.ToUInt16(value, 0)).AddMinutes(BitConverter.ToUInt16(value, 2))
-                        Return BaseDate.AddDays(BitConverter.ToInt32(value, 0)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(value, 4) / 0.3))
+                    Case &H26 : Return BitConverter.ToInt32(value, 0)
+                    Case &H6D : Return BitConverter.ToDouble(value, 0)
+                    Case &H68 : Return value(0) <> 0
+                    Case Else : Return BaseDate.AddDays(BitConverter.ToInt32(value, 0)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(value, 4) / 0.3))
                 End Select
-            Case &H6A, &H6C
-                ReadBytes(2)
-                Dim scale As Byte = ReadByte()
-                Dim length As Integer = ReadByte()
-                If length = 0 Then Return DBNull.Value
-                Dim positive As Boolean = ReadByte() = 1
-                Dim digits(11) As Byte
-                Array.Copy(ReadBytes(length - 1), digits, Math.Min(12, length - 1))
-                Return New Decimal(BitConverter.ToInt32(digits, 0), BitConverter.ToInt32(digits, 4), BitConverter.ToInt32(digits, 8), Not positive, scale)
-            Case &HE7, &HEF, &HA7, &HAF
+            Case &HE7
                 Dim maxLength As Integer = ReadUInt16()
                 ReadBytes(5)
                 Dim text As Byte()
@@ -116,8 +96,7 @@ Public Class TdsReader
                     If length = &HFFFF Then Return DBNull.Value
                     text = ReadBytes(length)
                 End If
-                If type = &HE7 OrElse type = &HEF Then Return Encoding.Unicode.GetString(text)
-                Return Encoding.Latin1.GetString(text)
+                Return Encoding.Unicode.GetString(text)
         End Select
         Throw New NotSupportedException("TDS type 0x" & type.ToString("X2") & " is not supported")
     End Function
