@@ -369,15 +369,15 @@ Public Class BARAcountName
                 mvarARTax = IIf(myReader.IsDBNull(12), "", myReader.GetValue(12))
                 mvarIncludeBactch = IIf(myReader.IsDBNull(13), False, myReader.GetValue(13))
                 mvarPermanentAccount = IIf(myReader.IsDBNull(14), False, myReader.GetValue(14))
-                mvarLastRemiderSent = IIf(myReader.IsDBNull(15), 0, myReader.GetValue(15))
+                mvarLastRemiderSent = IIf(myReader.IsDBNull(15), #1/1/1900#, myReader.GetValue(15))
                 mvarLastReminderText = IIf(myReader.IsDBNull(16), "", myReader.GetValue(16))
                 mvarNguoiDung.ID = IIf(myReader.IsDBNull(17), 0, myReader.GetValue(17))
                 mvarCapDo = IIf(myReader.IsDBNull(18), 0, myReader.GetValue(18))
-                mvarTGTN = IIf(myReader.IsDBNull(19), 0, myReader.GetValue(19))
+                mvarTGTN = IIf(myReader.IsDBNull(19), #1/1/1900#, myReader.GetValue(19))
                 mvarStatus = IIf(myReader.IsDBNull(20), 0, myReader.GetValue(20))
                 mvarFlagType = IIf(myReader.IsDBNull(21), 0, myReader.GetValue(21))
                 mvarNguoiDung2.ID = IIf(myReader.IsDBNull(22), 0, myReader.GetValue(22))
-                mvarTGTN2 = IIf(myReader.IsDBNull(23), 0, myReader.GetValue(23))
+                mvarTGTN2 = IIf(myReader.IsDBNull(23), #1/1/1900#, myReader.GetValue(23))
                 mvarCode = IIf(myReader.IsDBNull(24), "", myReader.GetValue(24))
                 mvarCode1 = IIf(myReader.IsDBNull(25), "", myReader.GetValue(25))
                 mvarStore = IIf(myReader.IsDBNull(26), 0, myReader.GetValue(26))
@@ -404,6 +404,7 @@ Public Class BARAcountName
 
             GetObject = True
         Catch ex As Exception
+            myReader.Close()
             MessageBox.Show(ex.Message.ToString, Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Stop)
         End Try
     End Function
@@ -429,15 +430,15 @@ Public Class BARAcountName
                 mvarARTax = IIf(myReader.IsDBNull(12), "", myReader.GetValue(12))
                 mvarIncludeBactch = IIf(myReader.IsDBNull(13), False, myReader.GetValue(13))
                 mvarPermanentAccount = IIf(myReader.IsDBNull(14), False, myReader.GetValue(14))
-                mvarLastRemiderSent = IIf(myReader.IsDBNull(15), 0, myReader.GetValue(15))
+                mvarLastRemiderSent = IIf(myReader.IsDBNull(15), #1/1/1900#, myReader.GetValue(15))
                 mvarLastReminderText = IIf(myReader.IsDBNull(16), "", myReader.GetValue(16))
                 mvarNguoiDung.ID = IIf(myReader.IsDBNull(17), 0, myReader.GetValue(17))
                 mvarCapDo = IIf(myReader.IsDBNull(18), 0, myReader.GetValue(18))
-                mvarTGTN = IIf(myReader.IsDBNull(19), 0, myReader.GetValue(19))
+                mvarTGTN = IIf(myReader.IsDBNull(19), #1/1/1900#, myReader.GetValue(19))
                 mvarStatus = IIf(myReader.IsDBNull(20), 0, myReader.GetValue(20))
                 mvarFlagType = IIf(myReader.IsDBNull(21), 0, myReader.GetValue(21))
                 mvarNguoiDung2.ID = IIf(myReader.IsDBNull(22), 0, myReader.GetValue(22))
-                mvarTGTN2 = IIf(myReader.IsDBNull(23), 0, myReader.GetValue(23))
+                mvarTGTN2 = IIf(myReader.IsDBNull(23), #1/1/1900#, myReader.GetValue(23))
                 mvarCode = IIf(myReader.IsDBNull(24), "", myReader.GetValue(24))
                 mvarCode1 = IIf(myReader.IsDBNull(25), "", myReader.GetValue(25))
                 mvarStore = IIf(myReader.IsDBNull(26), 0, myReader.GetValue(26))
@@ -462,12 +463,13 @@ Public Class BARAcountName
             mvarNguoiDung2.Load()
             GetObject = True
         Catch ex As Exception
+            myReader.Close()
             MessageBox.Show(ex.Message.ToString, Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Stop)
         End Try
     End Function
     ''' <summary>
-    ''' mvarID must be set before calling. Returns True once the procedure runs, even when no row
-    ''' matched, because GetObject's result is not checked.
+    ''' mvarID must be set before calling. Returns True even when no row matched, and False when
+    ''' GetObject cannot read the row.
     ''' </summary>
     Public Overloads Overrides Function Load() As Boolean
         Dim mySqlConnect As New SqlClient.SqlCommand
@@ -482,7 +484,7 @@ Public Class BARAcountName
             mySqlConnect.Parameters.AddWithValue("@mvarID", mvarID)
             mySqlConnect.CommandType = CommandType.StoredProcedure
             myReader = mySqlConnect.ExecuteReader
-            Call GetObject(myReader)
+            If Not GetObject(myReader) Then Return False
             myReader = Nothing
             mySqlConnect = Nothing
             Load = True
@@ -503,7 +505,7 @@ Public Class BARAcountName
             myOleDbConnect.Parameters.AddWithValue("@mvarID", mvarID)
             myOleDbConnect.CommandType = CommandType.StoredProcedure
             myOleDbReader = myOleDbConnect.ExecuteReader
-            Call GetObject(myOleDbReader, True)
+            If Not GetObject(myOleDbReader, True) Then Return False
             myOleDbReader = Nothing
             myOleDbConnect = Nothing
             Load = True
@@ -777,12 +779,12 @@ Public Class BARAcountName
     End Function
 
     ''' <summary>
-    ''' The guard checks this object's ID, but the delete is keyed on mvarParent. Every row sharing
+    ''' A Parent of 0 skips the call. Otherwise the delete is keyed on mvarParent: every row sharing
     ''' that Parent is removed, not only this one.
     ''' </summary>
     Public Function DeleteByParent() As Boolean
         Dim mySqlConnect As New SqlClient.SqlCommand
-        If mvarID = 0 Then Return True
+        If mvarParent = 0 Then Return True
         mySqlConnect = New SqlClient.SqlCommand
         mySqlConnect.CommandText = Me.TableName & "_Delete_ByParent"
         mySqlConnect.Connection = Me.DBWork
@@ -798,12 +800,12 @@ Public Class BARAcountName
     End Function
 
     ''' <summary>
-    ''' Same rule as the SQL Server version: an ID of 0 skips the call, and otherwise all rows with
+    ''' Same rule as the SQL Server version: a Parent of 0 skips the call, and otherwise all rows with
     ''' this Parent are deleted.
     ''' </summary>
     Public Function DeleteByParent(ByRef IsAccess As Boolean) As Boolean
         Dim myOleDbConnect As New OleDbCommand
-        If mvarID = 0 Then Return True
+        If mvarParent = 0 Then Return True
         myOleDbConnect = New OleDbCommand
         myOleDbConnect.CommandText = Me.TableName & "_Delete_ByParent"
         myOleDbConnect.Connection = Me.ACCWork
@@ -845,8 +847,8 @@ Public Class BARAcountName
         End Try
     End Function
     ''' <summary>
-    ''' Returns the procedure's scalar as an Integer. Nothing converts to 0, and when an exception
-    ''' is swallowed the function also returns 0.
+    ''' Returns the procedure's scalar as an Integer. Nothing converts to 0. When the procedure fails
+    ''' the function returns -1, as CheckStatus does.
     ''' </summary>
     Public Shared Function CheckExistsByParentMe(ByRef DBW As Data.SqlClient.SqlConnection, ByVal nParentMe As Integer) As Integer
         Dim myDBWCommand As New Data.SqlClient.SqlCommand
@@ -861,6 +863,7 @@ Public Class BARAcountName
             myDBWCommand = Nothing
             Return CheckExistsByParentMe
         Catch ex As Exception
+            Return -1 'Condition error
         End Try
     End Function
 

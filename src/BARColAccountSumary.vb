@@ -36,13 +36,12 @@ Public Class BARColAccountSumary
     End Sub
 
     ''' <summary>
-    ''' Keys the entry by the list size at the time of the call, e.g. 3 entries give key 3. After
-    ''' removals this can meet an existing key: with keys 0, 1 and 2, removing 1 leaves a count of
-    ''' 2, which is already taken.
+    ''' Keys the entry by ColCount, the key Remove(mObj, ColCount) takes. A ColCount already in
+    ''' the list is refused.
     ''' </summary>
     Public Overloads Sub Add(ByRef mObj As BARAccountSumary, ByRef ColCount As Integer)
         Try
-            mCol.Add(mCol.Count, mObj)
+            mCol.Add(ColCount, mObj)
         Catch Excep As System.Exception
             MessageBox.Show(Excep.Message.ToString, Title, _
                     MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -75,7 +74,7 @@ Public Class BARColAccountSumary
     End Sub
 
     ''' <summary>
-    ''' Reads columns 0 through 10, so the row must have at least 11 values. Copies the collection's
+    ''' Reads columns 0 through 12, so the row must have at least 13 values. Copies the collection's
     ''' ACCWork, TableName, DataIOMethod and Title onto the new entry.
     ''' </summary>
     Private Function GetObject(ByRef mObj As BARAccountSumary, ByRef mRow As Object, ByRef IsAccess As Boolean) As Boolean
@@ -101,8 +100,8 @@ Public Class BARColAccountSumary
             mObj.AccountNumber = IIf(Not IsDBNull(mRow(8)), mRow(8), "")
             mObj.ID = IIf(Not IsDBNull(mRow(9)), mRow(9), 0)
             mObj.Parent = IIf(Not IsDBNull(mRow(10)), mRow(10), 0)
-            mObj.AccountType = IIf(Not IsDBNull(mRow(9)), mRow(9), 0)
-            mObj.CreditLimit = IIf(Not IsDBNull(mRow(10)), mRow(10), 0)
+            mObj.AccountType = IIf(Not IsDBNull(mRow(11)), mRow(11), 0)
+            mObj.CreditLimit = IIf(Not IsDBNull(mRow(12)), mRow(12), 0)
             Return True
         Catch Excep As System.Exception
             MessageBox.Show(Excep.Message.ToString, Title, _
@@ -185,10 +184,9 @@ Public Class BARColAccountSumary
             End If
 
             For Each obj In ArrRows
-                GetObject(mObj, obj)
                 ' Goes through the single-argument Add, so each loaded entry is keyed by its Count
                 ' value.
-                Add(mObj)
+                If GetObject(mObj, obj) Then Add(mObj)
 
                 If Not prg Is Nothing Then
                     prg.Value = prg.Value + 1
@@ -202,6 +200,7 @@ Public Class BARColAccountSumary
             End If
             Return True
         Catch Excep As System.Exception
+            If Not rs Is Nothing Then rs.Close()
             MessageBox.Show(Excep.Message.ToString, Title, _
                     MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -241,8 +240,7 @@ Public Class BARColAccountSumary
             End If
 
             For Each obj In ArrRows
-                GetObject(mObj, obj)
-                Add(mObj)
+                If GetObject(mObj, obj) Then Add(mObj)
 
                 If Not prg Is Nothing Then
                     prg.Value = prg.Value + 1
@@ -256,6 +254,7 @@ Public Class BARColAccountSumary
             End If
             Return True
         Catch Excep As System.Exception
+            If Not rs Is Nothing Then rs.Close()
             MessageBox.Show(Excep.Message.ToString, Title, _
                     MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -295,8 +294,7 @@ Public Class BARColAccountSumary
             End If
 
             For Each obj In ArrRows
-                GetObject(mObj, obj)
-                Add(mObj)
+                If GetObject(mObj, obj) Then Add(mObj)
 
                 If Not prg Is Nothing Then
                     prg.Value = prg.Value + 1
@@ -310,6 +308,7 @@ Public Class BARColAccountSumary
             End If
             Return True
         Catch Excep As System.Exception
+            If Not rs Is Nothing Then rs.Close()
             MessageBox.Show(Excep.Message.ToString, Title, _
                     MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -349,8 +348,7 @@ Public Class BARColAccountSumary
             End If
 
             For Each obj In ArrRows
-                GetObject(mObj, obj)
-                Add(mObj)
+                If GetObject(mObj, obj) Then Add(mObj)
 
                 If Not prg Is Nothing Then
                     prg.Value = prg.Value + 1
@@ -364,6 +362,7 @@ Public Class BARColAccountSumary
             End If
             Return True
         Catch Excep As System.Exception
+            If Not rs Is Nothing Then rs.Close()
             MessageBox.Show(Excep.Message.ToString, Title, _
                     MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -403,8 +402,7 @@ Public Class BARColAccountSumary
             End If
 
             For Each obj In ArrRows
-                GetObject(mObj, obj)
-                Add(mObj)
+                If GetObject(mObj, obj) Then Add(mObj)
 
                 If Not prg Is Nothing Then
                     prg.Value = prg.Value + 1
@@ -418,6 +416,7 @@ Public Class BARColAccountSumary
             End If
             Return True
         Catch Excep As System.Exception
+            If Not rs Is Nothing Then rs.Close()
             MessageBox.Show(Excep.Message.ToString, Title, _
                     MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -457,8 +456,7 @@ Public Class BARColAccountSumary
             End If
 
             For Each obj In ArrRows
-                GetObject(mObj, obj)
-                Add(mObj)
+                If GetObject(mObj, obj) Then Add(mObj)
 
                 If Not prg Is Nothing Then
                     prg.Value = prg.Value + 1
@@ -472,6 +470,7 @@ Public Class BARColAccountSumary
             End If
             Return True
         Catch Excep As System.Exception
+            If Not rs Is Nothing Then rs.Close()
             MessageBox.Show(Excep.Message.ToString, Title, _
                     MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -507,8 +506,7 @@ Public Class BARColAccountSumary
             End If
 
             For Each obj In ArrRows
-                GetObject(mObj, obj)
-                Add(mObj)
+                If GetObject(mObj, obj) Then Add(mObj)
                 If Not prg Is Nothing Then
                     prg.Value = prg.Value + 1
                 End If
@@ -521,6 +519,7 @@ Public Class BARColAccountSumary
             End If
             Return True
         Catch Excep As System.Exception
+            If Not rs Is Nothing Then rs.Close()
             MessageBox.Show(Excep.Message.ToString, Title, _
                     MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -557,8 +556,7 @@ Public Class BARColAccountSumary
             End If
 
             For Each obj In ArrRows
-                GetObject(mObj, obj)
-                Add(mObj)
+                If GetObject(mObj, obj) Then Add(mObj)
                 If Not prg Is Nothing Then
                     prg.Value = prg.Value + 1
                 End If
@@ -571,6 +569,7 @@ Public Class BARColAccountSumary
             End If
             Return True
         Catch Excep As System.Exception
+            If Not rs Is Nothing Then rs.Close()
             MessageBox.Show(Excep.Message.ToString, Title, _
                     MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

@@ -33,10 +33,9 @@ Public Class BARColAcountName
     End Sub
     Public Overloads Sub Add(ByRef mObj As BARAcountName, ByRef ColCount As Integer)
         Try
-            ' The key is the count before the add, so keys run 0, 1, 2... as long as nothing has
-            ' been removed. Once an item is removed, a later add can reuse an existing key and be
-            ' rejected as a duplicate.
-            mCol.Add(mCol.Count, mObj)
+            ' The key is ColCount, the key Remove(mObj, ColCount) takes. A ColCount already in
+            ' the list is rejected as a duplicate.
+            mCol.Add(ColCount, mObj)
         Catch ex As Exception
             MessageBox.Show(ex.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -83,15 +82,15 @@ Public Class BARColAcountName
             mObj.ARTax = IIf(IsDBNull(mRow(12)), "", mRow(12))
             mObj.IncludeBactch = IIf(IsDBNull(mRow(13)), 0, mRow(13))
             mObj.PermanentAccount = IIf(IsDBNull(mRow(14)), 0, mRow(14))
-            mObj.LastRemiderSent = IIf(IsDBNull(mRow(15)), 0, mRow(15))
+            mObj.LastRemiderSent = IIf(IsDBNull(mRow(15)), #1/1/1900#, mRow(15))
             mObj.LastReminderText = IIf(IsDBNull(mRow(16)), "", mRow(16))
             mObj.NguoiDung.ID = IIf(IsDBNull(mRow(17)), 0, mRow(17))
             mObj.CapDo = IIf(IsDBNull(mRow(18)), 0, mRow(18))
-            mObj.TGTN = IIf(IsDBNull(mRow(19)), 0, mRow(19))
+            mObj.TGTN = IIf(IsDBNull(mRow(19)), #1/1/1900#, mRow(19))
             mObj.Status = IIf(IsDBNull(mRow(20)), 0, mRow(20))
             mObj.FlagType = IIf(IsDBNull(mRow(21)), 0, mRow(21))
             mObj.NguoiDung2.ID = IIf(IsDBNull(mRow(22)), 0, mRow(22))
-            mObj.TGTN2 = IIf(IsDBNull(mRow(23)), 0, mRow(23))
+            mObj.TGTN2 = IIf(IsDBNull(mRow(23)), #1/1/1900#, mRow(23))
             mObj.Code = IIf(IsDBNull(mRow(24)), "", mRow(24))
             mObj.Code1 = IIf(IsDBNull(mRow(25)), "", mRow(25))
             mObj.Store = IIf(IsDBNull(mRow(26)), 0, mRow(26))
@@ -129,7 +128,7 @@ Public Class BARColAcountName
     End Function
     ''' <summary>
     ''' The SQL Server row must hold at least 32 columns in this order (0 to 31, ending with Email
-    ''' and Balance). A shorter row fails at the first missing index. DBNull becomes 0 or "".
+    ''' and Balance). A shorter row fails at the first missing index. DBNull becomes 0, "" or 1/1/1900.
     ''' </summary>
     Private Overloads Function GetObject(ByRef mObj As BARAcountName, ByRef mRow As Object) As Boolean
         Try
@@ -154,15 +153,15 @@ Public Class BARColAcountName
             mObj.ARTax = IIf(IsDBNull(mRow(12)), "", mRow(12))
             mObj.IncludeBactch = IIf(IsDBNull(mRow(13)), 0, mRow(13))
             mObj.PermanentAccount = IIf(IsDBNull(mRow(14)), 0, mRow(14))
-            mObj.LastRemiderSent = IIf(IsDBNull(mRow(15)), 0, mRow(15))
+            mObj.LastRemiderSent = IIf(IsDBNull(mRow(15)), #1/1/1900#, mRow(15))
             mObj.LastReminderText = IIf(IsDBNull(mRow(16)), "", mRow(16))
             mObj.NguoiDung.ID = IIf(IsDBNull(mRow(17)), 0, mRow(17))
             mObj.CapDo = IIf(IsDBNull(mRow(18)), 0, mRow(18))
-            mObj.TGTN = IIf(IsDBNull(mRow(19)), 0, mRow(19))
+            mObj.TGTN = IIf(IsDBNull(mRow(19)), #1/1/1900#, mRow(19))
             mObj.Status = IIf(IsDBNull(mRow(20)), 0, mRow(20))
             mObj.FlagType = IIf(IsDBNull(mRow(21)), 0, mRow(21))
             mObj.NguoiDung2.ID = IIf(IsDBNull(mRow(22)), 0, mRow(22))
-            mObj.TGTN2 = IIf(IsDBNull(mRow(23)), 0, mRow(23))
+            mObj.TGTN2 = IIf(IsDBNull(mRow(23)), #1/1/1900#, mRow(23))
             mObj.Code = IIf(IsDBNull(mRow(24)), "", mRow(24))
             mObj.Code1 = IIf(IsDBNull(mRow(25)), "", mRow(25))
             mObj.Store = IIf(IsDBNull(mRow(26)), 0, mRow(26))
@@ -232,16 +231,15 @@ Public Class BARColAcountName
                 prg.Value = 0
             End If
             For Each Row In mCol
-                ' The result of GetObject is not checked. If a column read fails, the object is
-                ' still added, filled only up to the failing column.
-                GetObject(obj, Row)
-                Add(obj)
+                ' A row that GetObject cannot read is shown as an error and not added.
+                If GetObject(obj, Row) Then Add(obj)
                 If prg IsNot Nothing Then prg.Value += 1
                 obj = Nothing
             Next
             If prg IsNot Nothing Then prg.Value = 0
             LoadAll = True
         Catch ex As Exception
+            If Reader IsNot Nothing Then Reader.Close()
             MessageBox.Show(ex.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
@@ -265,12 +263,12 @@ Public Class BARColAcountName
             Loop
             Reader.Close()
             For Each Row In mCol
-                GetObject(obj, Row, True)
-                Add(obj)
+                If GetObject(obj, Row, True) Then Add(obj)
                 obj = Nothing
             Next
             LoadAll = True
         Catch ex As Exception
+            If Reader IsNot Nothing Then Reader.Close()
             MessageBox.Show(ex.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
@@ -319,14 +317,14 @@ Public Class BARColAcountName
                 prg.Value = 0
             End If
             For Each Row In mCol
-                GetObject(obj, Row)
-                Add(obj)
+                If GetObject(obj, Row) Then Add(obj)
                 If prg IsNot Nothing Then prg.Value += 1
                 obj = Nothing
             Next
             If prg IsNot Nothing Then prg.Value = 0
             LoadByParent = True
         Catch ex As Exception
+            If Reader IsNot Nothing Then Reader.Close()
             MessageBox.Show(ex.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
@@ -351,12 +349,12 @@ Public Class BARColAcountName
             Loop
             Reader.Close()
             For Each Row In mCol
-                GetObject(obj, Row, True)
-                Add(obj)
+                If GetObject(obj, Row, True) Then Add(obj)
                 obj = Nothing
             Next
             LoadByParent = True
         Catch ex As Exception
+            If Reader IsNot Nothing Then Reader.Close()
             MessageBox.Show(ex.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function

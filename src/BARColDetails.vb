@@ -88,13 +88,12 @@ Public Class BARColDetails
     End Property
 
     ''' <summary>
-    ''' The key is the number of items already held, so a list filled only this way gets keys 0, 1,
-    ''' 2 and so on. After a Remove, the next key can equal one still present, and that add is
-    ''' refused.
+    ''' The key is ColCount, which pairs with Remove(mObj, ColCount). A ColCount already in the
+    ''' list is refused.
     ''' </summary>
     Public Sub Add(ByRef mObj As AccountReceivable.BARDetails, ByRef ColCount As Integer)
         Try
-            mCol.Add(mCol.Count, mObj)
+            mCol.Add(ColCount, mObj)
         Catch ex As Exception
             MessageBox.Show(ex.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -157,7 +156,7 @@ Public Class BARColDetails
 
     ''' <summary>
     ''' Column order must match what the load procedures return: 30 columns, 0 to 29. A DBNull
-    ''' becomes 0 or "".
+    ''' becomes 0, "" or 1/1/1900.
     ''' </summary>
     Private Function GetObject(ByRef mObj As AccountReceivable.BARDetails, ByRef mRow As Object) As Boolean
         Try
@@ -177,7 +176,7 @@ Public Class BARColDetails
             mObj.Debitor = IIf(Not IsDBNull(mRow(6)), mRow(6), 0)
             mObj.DebitorOrigin = IIf(Not IsDBNull(mRow(7)), mRow(7), 0)
             mObj.GuestName = IIf(Not IsDBNull(mRow(8)), mRow(8), "")
-            mObj.NgayThang = IIf(Not IsDBNull(mRow(9)), mRow(9), 0)
+            mObj.NgayThang = IIf(Not IsDBNull(mRow(9)), mRow(9), #1/1/1900#)
             mObj.Description = IIf(Not IsDBNull(mRow(10)), mRow(10), "")
             mObj.Debit = IIf(Not IsDBNull(mRow(11)), mRow(11), 0)
             mObj.Credit = IIf(Not IsDBNull(mRow(12)), mRow(12), 0)
@@ -185,9 +184,9 @@ Public Class BARColDetails
             mObj.TypeCode = IIf(Not IsDBNull(mRow(14)), mRow(14), 0)
             mObj.NguoiDung.ID = IIf(Not IsDBNull(mRow(15)), mRow(15), 0)
             mObj.CapDo = IIf(Not IsDBNull(mRow(16)), mRow(16), 0)
-            mObj.TGTN = IIf(Not IsDBNull(mRow(17)), mRow(17), 0)
+            mObj.TGTN = IIf(Not IsDBNull(mRow(17)), mRow(17), #1/1/1900#)
             mObj.NguoiDung2.ID = IIf(Not IsDBNull(mRow(18)), mRow(18), 0)
-            mObj.TGTN2 = IIf(Not IsDBNull(mRow(19)), mRow(19), 0)
+            mObj.TGTN2 = IIf(Not IsDBNull(mRow(19)), mRow(19), #1/1/1900#)
             mObj.GhiChu = IIf(Not IsDBNull(mRow(20)), mRow(20), "")
             mObj.Invoice = IIf(Not IsDBNull(mRow(21)), mRow(21), "")
             mObj.FlagType = IIf(Not IsDBNull(mRow(22)), mRow(22), 0)
@@ -268,8 +267,7 @@ Public Class BARColDetails
             ' Loaded objects are appended to whatever the list already holds. Call RemoveAll first
             ' for a fresh load.
             For Each mRow In mData
-                Me.GetObject(mObj, mRow)
-                Me.Add(mObj)
+                If Me.GetObject(mObj, mRow) Then Me.Add(mObj)
                 If Not prg Is Nothing Then prg.Value = prg.Value + 1
                 mObj = Nothing
             Next
@@ -277,6 +275,7 @@ Public Class BARColDetails
             If Not prg Is Nothing Then prg.Value = 0
             LoadAll = True
         Catch ex As Exception
+            If Not drTemp Is Nothing Then drTemp.Close()
             MessageBox.Show(ex.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
@@ -322,8 +321,7 @@ Public Class BARColDetails
             End If
 
             For Each mRow In mData
-                Me.GetObjectImport(mObj, mRow)
-                Me.Add(mObj)
+                If Me.GetObjectImport(mObj, mRow) Then Me.Add(mObj)
                 If Not prg Is Nothing Then prg.Value = prg.Value + 1
                 mObj = Nothing
             Next
@@ -331,6 +329,7 @@ Public Class BARColDetails
             If Not prg Is Nothing Then prg.Value = 0
             ImportAllFromFO = True
         Catch ex As Exception
+            If Not drTemp Is Nothing Then drTemp.Close()
             MessageBox.Show(ex.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
@@ -389,8 +388,7 @@ Public Class BARColDetails
             End If
 
             For Each mRow In mData
-                Me.GetObject(mObj, mRow)
-                Me.Add(mObj)
+                If Me.GetObject(mObj, mRow) Then Me.Add(mObj)
                 If Not prg Is Nothing Then prg.Value = prg.Value + 1
                 mObj = Nothing
             Next
@@ -398,6 +396,7 @@ Public Class BARColDetails
             If Not prg Is Nothing Then prg.Value = 0
             LoadByAccountName = True
         Catch ex As Exception
+            If Not drTemp Is Nothing Then drTemp.Close()
             MessageBox.Show(ex.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
@@ -439,8 +438,7 @@ Public Class BARColDetails
             End If
 
             For Each mRow In mData
-                Me.GetObject(mObj, mRow)
-                Me.Add(mObj)
+                If Me.GetObject(mObj, mRow) Then Me.Add(mObj)
                 If Not prg Is Nothing Then prg.Value = prg.Value + 1
                 mObj = Nothing
             Next
@@ -448,6 +446,7 @@ Public Class BARColDetails
             If Not prg Is Nothing Then prg.Value = 0
             LoadByParent = True
         Catch ex As Exception
+            If Not drTemp Is Nothing Then drTemp.Close()
             MessageBox.Show(ex.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
@@ -494,8 +493,7 @@ Public Class BARColDetails
             End If
 
             For Each mRow In mData
-                Me.GetObject(mObj, mRow)
-                Me.Add(mObj)
+                If Me.GetObject(mObj, mRow) Then Me.Add(mObj)
                 If Not prg Is Nothing Then prg.Value = prg.Value + 1
                 mObj = Nothing
             Next
@@ -503,6 +501,7 @@ Public Class BARColDetails
             If Not prg Is Nothing Then prg.Value = 0
             LoadByNgayThang = True
         Catch ex As Exception
+            If Not drTemp Is Nothing Then drTemp.Close()
             MessageBox.Show(ex.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
@@ -547,8 +546,7 @@ Public Class BARColDetails
             End If
 
             For Each mRow In mData
-                Me.GetObject(mObj, mRow)
-                Me.Add(mObj)
+                If Me.GetObject(mObj, mRow) Then Me.Add(mObj)
                 If Not prg Is Nothing Then prg.Value = prg.Value + 1
                 mObj = Nothing
             Next
@@ -556,6 +554,7 @@ Public Class BARColDetails
             If Not prg Is Nothing Then prg.Value = 0
             LoadByNgayThang = True
         Catch ex As Exception
+            If Not drTemp Is Nothing Then drTemp.Close()
             MessageBox.Show(ex.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function

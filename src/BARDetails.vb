@@ -411,7 +411,7 @@ Public Class BARDetails
         Try
 
             ' Columns 0 to 30 must come in exactly this order from the _Load procedure, and
-            ' the SQL overload below reads the same layout. A NULL column becomes 0 or an
+            ' the SQL overload below reads the same layout. A NULL column becomes 0, 1/1/1900 or an
             ' empty string. IIf evaluates both arguments, so GetValue also runs for NULL
             ' columns. If no row comes back, every field keeps its previous value, the linked
             ' objects still reload with their current IDs, and True is returned.
@@ -425,7 +425,7 @@ Public Class BARDetails
                 mvarDebitor = IIf(myReader.IsDBNull(6), 0, myReader.GetValue(6))
                 mvarDebitorOrigin = IIf(myReader.IsDBNull(7), 0, myReader.GetValue(7))
                 mvarGuestName = IIf(myReader.IsDBNull(8), "", myReader.GetValue(8))
-                mvarNgayThang = IIf(myReader.IsDBNull(9), 0, myReader.GetValue(9))
+                mvarNgayThang = IIf(myReader.IsDBNull(9), #1/1/1900#, myReader.GetValue(9))
                 mvarDescription = IIf(myReader.IsDBNull(10), "", myReader.GetValue(10))
                 mvarDebit = IIf(myReader.IsDBNull(11), 0, myReader.GetValue(11))
                 mvarCredit = IIf(myReader.IsDBNull(12), 0, myReader.GetValue(12))
@@ -433,9 +433,9 @@ Public Class BARDetails
                 mvarTypeCode = IIf(myReader.IsDBNull(14), 0, myReader.GetValue(14))
                 mvarNguoiDung.ID = IIf(myReader.IsDBNull(15), 0, myReader.GetValue(15))
                 mvarCapDo = IIf(myReader.IsDBNull(16), 0, myReader.GetValue(16))
-                mvarTGTN = IIf(myReader.IsDBNull(17), 0, myReader.GetValue(17))
+                mvarTGTN = IIf(myReader.IsDBNull(17), #1/1/1900#, myReader.GetValue(17))
                 mvarNguoiDung2.ID = IIf(myReader.IsDBNull(18), 0, myReader.GetValue(18))
-                mvarTGTN2 = IIf(myReader.IsDBNull(19), 0, myReader.GetValue(19))
+                mvarTGTN2 = IIf(myReader.IsDBNull(19), #1/1/1900#, myReader.GetValue(19))
                 mvarGhiChu = IIf(myReader.IsDBNull(20), "", myReader.GetValue(20))
                 mvarInvoice = IIf(myReader.IsDBNull(21), "", myReader.GetValue(21))
                 mvarStatus = IIf(myReader.IsDBNull(22), 0, myReader.GetValue(22))
@@ -464,6 +464,7 @@ Public Class BARDetails
             mvarNguoiDung2.Load(True)
             Return True
         Catch ex As Exception
+            myReader.Close()
             MessageBox.Show(ex.Message.ToString, Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Stop)
         End Try
     End Function
@@ -491,7 +492,7 @@ Public Class BARDetails
                 mvarDebitor = IIf(myReader.IsDBNull(6), 0, myReader.GetValue(6))
                 mvarDebitorOrigin = IIf(myReader.IsDBNull(7), 0, myReader.GetValue(7))
                 mvarGuestName = IIf(myReader.IsDBNull(8), "", myReader.GetValue(8))
-                mvarNgayThang = IIf(myReader.IsDBNull(9), 0, myReader.GetValue(9))
+                mvarNgayThang = IIf(myReader.IsDBNull(9), #1/1/1900#, myReader.GetValue(9))
                 mvarDescription = IIf(myReader.IsDBNull(10), "", myReader.GetValue(10))
                 mvarDebit = IIf(myReader.IsDBNull(11), 0, myReader.GetValue(11))
                 mvarCredit = IIf(myReader.IsDBNull(12), 0, myReader.GetValue(12))
@@ -499,9 +500,9 @@ Public Class BARDetails
                 mvarTypeCode = IIf(myReader.IsDBNull(14), 0, myReader.GetValue(14))
                 mvarNguoiDung.ID = IIf(myReader.IsDBNull(15), 0, myReader.GetValue(15))
                 mvarCapDo = IIf(myReader.IsDBNull(16), 0, myReader.GetValue(16))
-                mvarTGTN = IIf(myReader.IsDBNull(17), 0, myReader.GetValue(17))
+                mvarTGTN = IIf(myReader.IsDBNull(17), #1/1/1900#, myReader.GetValue(17))
                 mvarNguoiDung2.ID = IIf(myReader.IsDBNull(18), 0, myReader.GetValue(18))
-                mvarTGTN2 = IIf(myReader.IsDBNull(19), 0, myReader.GetValue(19))
+                mvarTGTN2 = IIf(myReader.IsDBNull(19), #1/1/1900#, myReader.GetValue(19))
                 mvarGhiChu = IIf(myReader.IsDBNull(20), "", myReader.GetValue(20))
                 mvarInvoice = IIf(myReader.IsDBNull(21), "", myReader.GetValue(21))
                 mvarStatus = IIf(myReader.IsDBNull(22), 0, myReader.GetValue(22))
@@ -531,6 +532,7 @@ Public Class BARDetails
             mvarNguoiDung2.Load()
             Return True
         Catch ex As Exception
+            myReader.Close()
             MessageBox.Show(ex.Message.ToString, Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Stop)
         End Try
     End Function
@@ -545,14 +547,13 @@ Public Class BARDetails
         Try
             Dim myReader As SqlDataReader
             ' The procedure name is built from TableName, for example "DATA_ARDetails_Load"
-            ' for the default table. True is returned once the command has run, whatever
-            ' GetObject returns.
+            ' for the default table. False is returned when GetObject cannot read the row.
             myConn.CommandText = TableName & "_Load"
             myConn.Connection = Me.DBWork
             myConn.Parameters.AddWithValue("@mvarID", mvarID)
             myConn.CommandType = CommandType.StoredProcedure
             myReader = myConn.ExecuteReader
-            GetObject(myReader)
+            If Not GetObject(myReader) Then Return False
             myReader = Nothing
             myConn = Nothing
             Return True
@@ -576,7 +577,7 @@ Public Class BARDetails
             myConn.Parameters.AddWithValue("@mvarID", mvarID)
             myConn.CommandType = CommandType.StoredProcedure
             myReader = myConn.ExecuteReader
-            GetObject(myReader, True)
+            If Not GetObject(myReader, True) Then Return False
             myReader = Nothing
             myConn = Nothing
             Return True
@@ -688,7 +689,7 @@ Public Class BARDetails
 
             Return True
         Catch ex As Exception
-            myTrans.Rollback()
+            If myTrans IsNot Nothing AndAlso myTrans.Connection IsNot Nothing Then myTrans.Rollback()
             MessageBox.Show(ex.Message.ToString, Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Stop)
             Return False
         End Try
@@ -1025,9 +1026,9 @@ Public Class BARDetails
 
     Public Function DeleteByParent() As Boolean
         Dim myConn As New SqlCommand
-        ' The guard checks this row's ID, but the procedure is given only mvarParent. It
+        ' A Parent of 0 skips the call. The procedure is given only mvarParent. It
         ' removes whatever the _Delete_ByParent procedure matches for that parent.
-        If mvarID <> 0 Then
+        If mvarParent <> 0 Then
             myConn = New SqlCommand
             myConn.CommandText = TableName & "_Delete_ByParent"
             myConn.Connection = Me.DBWork
@@ -1047,9 +1048,9 @@ Public Class BARDetails
 
     Public Function DeleteByParent(ByRef IsAccess As Boolean) As Boolean
         Dim myConn As New System.Data.OleDb.OleDbCommand
-        ' The guard checks this row's ID, while the rows removed are chosen by mvarParent on
+        ' A Parent of 0 skips the call; the rows removed are chosen by mvarParent on
         ' the Access connection.
-        If mvarID <> 0 Then
+        If mvarParent <> 0 Then
             myConn = New System.Data.OleDb.OleDbCommand
             myConn.CommandText = TableName & "_Delete_ByParent"
             myConn.Connection = Me.ACCWork

@@ -57,10 +57,10 @@ Public Class BARTranferTracer
             If myReader.Read Then
                 mvarID = IIf(myReader.IsDBNull(0), 0, myReader.GetValue(0))
                 mvarParent = IIf(myReader.IsDBNull(1), 0, myReader.GetValue(1))
-                mvarNgayThang = IIf(myReader.IsDBNull(2), 0, myReader.GetValue(2))
+                mvarNgayThang = IIf(myReader.IsDBNull(2), #1/1/1900#, myReader.GetValue(2))
                 mvarNguoiDung.ID = IIf(myReader.IsDBNull(3), 0, myReader.GetValue(3))
 
-                mvarTGTN = IIf(myReader.IsDBNull(4), 0, myReader.GetValue(4))
+                mvarTGTN = IIf(myReader.IsDBNull(4), #1/1/1900#, myReader.GetValue(4))
                 mvarGhiChu = IIf(myReader.IsDBNull(5), "", myReader.GetValue(5))
 
             End If
@@ -72,6 +72,7 @@ Public Class BARTranferTracer
             mvarNguoiDung.Load(True)
             GetObject = True
         Catch e As Exception
+            myReader.Close()
 
             MessageBox.Show(e.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -82,10 +83,10 @@ Public Class BARTranferTracer
             If myReader.Read Then
                 mvarID = IIf(myReader.IsDBNull(0), 0, myReader.GetValue(0))
                 mvarParent = IIf(myReader.IsDBNull(1), 0, myReader.GetValue(1))
-                mvarNgayThang = IIf(myReader.IsDBNull(2), 0, myReader.GetValue(2))
+                mvarNgayThang = IIf(myReader.IsDBNull(2), #1/1/1900#, myReader.GetValue(2))
                 mvarNguoiDung.ID = IIf(myReader.IsDBNull(3), 0, myReader.GetValue(3))
 
-                mvarTGTN = IIf(myReader.IsDBNull(4), 0, myReader.GetValue(4))
+                mvarTGTN = IIf(myReader.IsDBNull(4), #1/1/1900#, myReader.GetValue(4))
                 mvarGhiChu = IIf(myReader.IsDBNull(5), "", myReader.GetValue(5))
 
             End If
@@ -97,6 +98,7 @@ Public Class BARTranferTracer
             mvarNguoiDung.Load()
             GetObject = True
         Catch e As Exception
+            myReader.Close()
 
             MessageBox.Show(e.Message.ToString, Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -117,9 +119,8 @@ Public Class BARTranferTracer
                 .CommandType = CommandType.StoredProcedure
                 myReader = .ExecuteReader
 
-                ' The result of GetObject is not checked. Load returns True whenever the command
-                ' itself ran.
-                GetObject(myReader)
+                ' Load returns False when GetObject cannot read the row.
+                If Not GetObject(myReader) Then Return False
                 myReader = Nothing
             End With
             cm = Nothing
@@ -144,7 +145,7 @@ Public Class BARTranferTracer
                 .Parameters.AddWithValue("@mvarID", mvarID)
                 .CommandType = CommandType.StoredProcedure
                 myReader = .ExecuteReader
-                GetObject(myReader, True)
+                If Not GetObject(myReader, True) Then Return False
                 myReader = Nothing
             End With
             cm = Nothing
@@ -530,9 +531,9 @@ Public Class BARTranferTracer
     Public Function DeleteByParent() As Boolean
 
         Dim myCom As New SqlClient.SqlCommand
-        ' The guard tests the entry's own ID, not Parent, so an unsaved entry deletes nothing even
-        ' when Parent is set.
-        If mvarID = 0 Then
+        ' A Parent of 0 skips the call, so an unsaved entry with Parent set still deletes
+        ' its parent's rows.
+        If mvarParent = 0 Then
             DeleteByParent = True
             Exit Function
         End If
@@ -554,7 +555,7 @@ Public Class BARTranferTracer
     Public Function DeleteByParent(ByRef IsAccess As Boolean) As Boolean
 
         Dim myCom As New OleDb.OleDbCommand
-        If mvarID = 0 Then
+        If mvarParent = 0 Then
             DeleteByParent = True
             Exit Function
         End If
@@ -598,8 +599,9 @@ Public Class BARTranferTracer
 
                 Catch ex As Exception
                     ' When the query fails, dValue is set to the minimum date and the function
-                    ' still returns True.
+                    ' returns False.
                     dValue = #1/1/1900#
+                    Return False
                 End Try
             End With
             myCom = Nothing

@@ -1,6 +1,6 @@
 Module mLib
     Public Const ADD_NEW_ITEM = "ZENLETEC_ADDNEW" 'dung de nhan biet 1 dong add new item trong cac bang liet ke
-    Public Const FORMAT_DATE = "mm/dd/yyyy"
+    Public Const FORMAT_DATE = "MM/dd/yyyy"
     Public Const FORMAT_DATE_TIME = "ddMMMyyyy hh:mm"
     ''' <summary>
     ''' Thousands separators and two decimals, for example 1234567.5 gives "1,234,567.50". Because #

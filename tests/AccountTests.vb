@@ -41,6 +41,12 @@ Public Class AccountTests
         Assert.Equal(account.TGTN2, again.TGTN2)
         Assert.Equal("117,118", Actions(account.ID, 101))
 
+        Scalar("UPDATE DATA_ARAcountName SET LastRemiderSent = NULL, TGTN = NULL, TGTN2 = NULL WHERE ID = @p0", account.ID)
+        Dim undated As New BARAcountName With {.DBWork = Connection, .Title = Caption, .ID = account.ID}
+        Assert.True(undated.Load())
+        Assert.Equal(#1/1/1900#, undated.LastRemiderSent)
+        Assert.Equal(#1/1/1900#, undated.TGTN2)
+        Assert.Equal("ar@example.com", undated.Email)
         Assert.True(again.Delete())
         Assert.Equal(0, Scalar("SELECT count(*)::int FROM DATA_ARAcountName WHERE ID = @p0", account.ID))
         Assert.Equal("117,118,119", Actions(account.ID, 101))
@@ -62,7 +68,7 @@ Public Class AccountTests
         Assert.NotEqual(originalID, copy.ID)
         Assert.Equal(2, Scalar("SELECT count(*)::int FROM DATA_ARAcountName WHERE Parent = @p0 AND AccountName = @p1", parent, "Mekong Travel"))
 
-        Assert.True(account.DeleteByParent())
+        Assert.True(New BARAcountName With {.DBWork = Connection, .Parent = parent}.DeleteByParent())
         Assert.Equal(0, Scalar("SELECT count(*)::int FROM DATA_ARAcountName WHERE Parent = @p0", parent))
         Assert.Empty(Shown)
     End Sub
@@ -72,6 +78,7 @@ Public Class AccountTests
         Dim parent As Integer = Unique()
         NewAccount("Hue Heritage", parent).Save()
         NewAccount("Hoi An Trips", parent).Save()
+        Scalar("UPDATE DATA_ARAcountName SET TGTN = NULL WHERE Parent = @p0", parent)
         Dim all As New BARColAcountName With {.DBWork = Connection, .Title = Caption}
         Assert.True(all.LoadAll())
         Assert.Equal(2, all.FindAllChildrent(parent).Count)
@@ -109,6 +116,7 @@ Public Class AccountTests
         Assert.Equal(60.0, BARAcountName.GetBalance(Connection, account.ParentMe))
         Assert.Equal(0.0, BARAcountName.GetBalance(Connection, nobody))
         Assert.Equal(0.0, BARAcountName.GetBalance(New SqlConnection(), account.ParentMe))
+        Assert.Equal(-1, BARAcountName.CheckExistsByParentMe(New SqlConnection(), account.ParentMe))
         Assert.Empty(Shown)
     End Sub
 

@@ -35,6 +35,12 @@ Public Class DetailsTests
         Assert.Equal(50.0, Scalar("SELECT Credit FROM DATA_ARDetails WHERE ID = @p0", line.ID))
         Assert.Equal("1,4", Actions(line.ID, 102))
 
+        Scalar("UPDATE DATA_ARDetails SET NgayThang = NULL, TGTN = NULL, TGTN2 = NULL WHERE ID = @p0", line.ID)
+        Dim undated As New BARDetails With {.DBWork = Connection, .Title = Caption, .ID = line.ID}
+        Assert.True(undated.Load())
+        Assert.Equal(#1/1/1900#, undated.NgayThang)
+        Assert.Equal("INV-1", undated.Invoice)
+        Assert.Equal("Phu Quoc Resort", undated.AccountName.AccountName)
         Assert.True(loaded.Delete())
         Assert.Equal(0, Scalar("SELECT count(*)::int FROM DATA_ARDetails WHERE ID = @p0", line.ID))
         Assert.Equal("1,4,2", Actions(line.ID, 102))
@@ -49,6 +55,10 @@ Public Class DetailsTests
         Assert.False(line.Save())
         Assert.Equal({Caption}, Shown)
         Assert.True(line.DBWork.State = ConnectionState.Open)
+        line.DBWork = New SqlClient.SqlConnection()
+        line.TableName = "DATA_ARDetails"
+        Assert.False(line.Save())
+        Assert.Equal({Caption, Caption}, Shown)
     End Sub
 
     <Fact>
@@ -62,7 +72,10 @@ Public Class DetailsTests
         Dim last As BARDetails = NewLine(account, #3/31/2025 11:30:00 PM#, 0, 30)
         last.Parent = parent
         last.Save()
-        NewLine(account, #4/1/2025#, 5, 0).Save()
+        Dim april As BARDetails = NewLine(account, #4/1/2025#, 5, 0)
+        april.Parent = Unique()
+        april.Save()
+        Scalar("UPDATE DATA_ARDetails SET TGTN = NULL WHERE Parent = @p0", parent)
 
         Dim all As BARColDetails = NewList()
         Assert.True(all.LoadAll())
@@ -94,6 +107,8 @@ Public Class DetailsTests
         Assert.True(byParent.Delete())
         Assert.Equal(0, byParent.Count)
         Assert.Equal(0, Scalar("SELECT count(*)::int FROM DATA_ARDetails WHERE Parent = @p0", parent))
+        Assert.True(New BARDetails With {.DBWork = Connection, .Parent = april.Parent}.DeleteByParent())
+        Assert.Equal(0, Scalar("SELECT count(*)::int FROM DATA_ARDetails WHERE Parent = @p0", april.Parent))
         Assert.Empty(Shown)
     End Sub
 

@@ -132,7 +132,7 @@ Public Class ListTests
     <Fact>
     Public Sub FailedQueriesGiveTheirDefaults()
         Dim lastTransfer As Date = #1/2/2025#
-        Assert.True(BARTranferTracer.GetLastTransfer(New SqlConnection(), lastTransfer))
+        Assert.False(BARTranferTracer.GetLastTransfer(New SqlConnection(), lastTransfer))
         Assert.Equal(#1/1/1900#, lastTransfer)
     End Sub
 End Class

@@ -22,6 +22,11 @@ Public Class TransferTests
         loaded.GhiChu = "checked"
         Assert.True(loaded.Save())
         Assert.Equal("1,4", Actions(transfer.ID, 103))
+        Scalar("UPDATE DATA_ARTranferTracer SET TGTN = NULL WHERE ID = @p0", transfer.ID)
+        Dim undated As New BARTranferTracer With {.DBWork = Connection, .Title = Caption, .ID = transfer.ID}
+        Assert.True(undated.Load())
+        Assert.Equal(#1/1/1900#, undated.TGTN)
+        Assert.Equal("checked", undated.GhiChu)
         Dim earlier As New BARTranferTracer With {.DBWork = Connection, .Parent = transfer.Parent, .NgayThang = #7/1/2025#}
         earlier.Save()
 
@@ -31,7 +36,7 @@ Public Class TransferTests
 
         Assert.True(loaded.Delete())
         Assert.Equal(1, Scalar("SELECT count(*)::int FROM DATA_ARTranferTracer WHERE Parent = @p0", transfer.Parent))
-        Assert.True(earlier.DeleteByParent())
+        Assert.True(New BARTranferTracer With {.DBWork = Connection, .Parent = transfer.Parent}.DeleteByParent())
         lastTransfer = #1/1/2000#
         Assert.True(BARTranferTracer.GetLastTransfer(Connection, lastTransfer))
         Assert.Equal(#1/1/2000#, lastTransfer)
