@@ -515,7 +515,7 @@ Public Class BARAcountName
     End Function
     Public Overloads Overrides Function Save() As Boolean
         Dim mySqlConnect As New SqlClient.SqlCommand
-        Dim loadObj As Boolean
+        Dim blnUpdate As Boolean
         ' ID 0 means not yet stored: the insert procedure returns the new key through the @mvarID
         ' output parameter, which is read back after execution.
         If mvarID = 0 Then
@@ -523,7 +523,7 @@ Public Class BARAcountName
             mySqlConnect.Parameters.AddWithValue("@mvarID", mvarID)
             mySqlConnect.Parameters("@mvarID").Direction = ParameterDirection.Output
         Else
-            loadObj = True
+            blnUpdate = True
             mySqlConnect.Parameters.AddWithValue("@mvarID", mvarID)
             mySqlConnect.CommandText = Me.TableName & "_Update"
         End If
@@ -584,9 +584,9 @@ Public Class BARAcountName
                 TheoDoiHanhDong.DataIOMethod = Me.DataIOMethod
                 TheoDoiHanhDong.Parent = mvarNguoiDung
                 TheoDoiHanhDong.ObjectID = mvarID
-                ' loadObj is set only on the update branch, so 118 is logged for an update and 117
+                ' blnUpdate is set only on the update branch, so 118 is logged for an update and 117
                 ' for an insert, both under table 101.
-                If loadObj Then
+                If blnUpdate Then
                     TheoDoiHanhDong.ActionID = 118
                 Else
                     TheoDoiHanhDong.ActionID = 117
@@ -881,10 +881,10 @@ Public Class BARAcountName
             myDBWCommand.Parameters.AddWithValue("@mvarParentMe", nParentMe)
             myDBWCommand.CommandType = CommandType.StoredProcedure
             Try
-                Dim arr As Object
-                arr = myDBWCommand.ExecuteScalar
-                If Not IsDBNull(arr) Then
-                    CheckStatus = arr
+                Dim myVal As Object
+                myVal = myDBWCommand.ExecuteScalar
+                If Not IsDBNull(myVal) Then
+                    CheckStatus = myVal
                 Else
                     CheckStatus = TypeStatus.Normal 'Condition normal
                 End If

@@ -709,11 +709,11 @@ Public Class BARColAccountSumary
     ''' entry with this ID, or Nothing if there is none.
     ''' </summary>
     Public Function FindByID(ByRef ID As Integer) As BARAccountSumary
-        Dim i As BARAccountSumary
+        Dim mObj As BARAccountSumary
         Try
-            For Each i In Me
-                If i.ID = ID Then
-                    FindByID = i
+            For Each mObj In Me
+                If mObj.ID = ID Then
+                    FindByID = mObj
                     Exit Function
                 End If
             Next

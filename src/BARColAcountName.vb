@@ -210,16 +210,14 @@ Public Class BARColAcountName
             mCmd.Connection = DBWork
             mCmd.CommandType = CommandType.StoredProcedure
             Reader = mCmd.ExecuteReader
-            ' This local ArrayList hides the mCol field. Add further down still writes to the
-            ' field.
-            Dim mCol As New ArrayList
+            Dim ArrRows As New ArrayList
             Do While Reader.Read
                 ' The rows are copied out and the reader is closed before GetObject runs. That way
                 ' the related-object loads inside GetObject never run while this reader is open on
                 ' the same connection.
                 Dim vals(Reader.FieldCount - 1) As Object
                 Reader.GetValues(vals)
-                mCol.Add(vals)
+                ArrRows.Add(vals)
                 vals = Nothing
             Loop
             Reader.Close()
@@ -227,10 +225,10 @@ Public Class BARColAcountName
             ' ProgressBar does. If an exception occurs mid-loop, it is left part-filled instead of
             ' being reset to 0.
             If prg IsNot Nothing Then
-                prg.Maximum = mCol.Count
+                prg.Maximum = ArrRows.Count
                 prg.Value = 0
             End If
-            For Each Row In mCol
+            For Each Row In ArrRows
                 ' A row that GetObject cannot read is shown as an error and not added.
                 If GetObject(obj, Row) Then Add(obj)
                 If prg IsNot Nothing Then prg.Value += 1
@@ -254,15 +252,15 @@ Public Class BARColAcountName
             mCmd.Connection = ACCWork
             mCmd.CommandType = CommandType.StoredProcedure
             Reader = mCmd.ExecuteReader
-            Dim mCol As New ArrayList
+            Dim ArrRows As New ArrayList
             Do While Reader.Read
                 Dim vals(Reader.FieldCount - 1) As Object
                 Reader.GetValues(vals)
-                mCol.Add(vals)
+                ArrRows.Add(vals)
                 vals = Nothing
             Loop
             Reader.Close()
-            For Each Row In mCol
+            For Each Row In ArrRows
                 If GetObject(obj, Row, True) Then Add(obj)
                 obj = Nothing
             Next
@@ -280,12 +278,12 @@ Public Class BARColAcountName
     Public Function FindAllChildrent(ByRef ParentID As Integer) As BARColAcountName
         Try
             FindAllChildrent = New BARColAcountName
-            Dim objBKE As BARAcountName
-            For Each objBKE In mCol.Values
-                If objBKE.Parent = ParentID Then
+            Dim objAccountName As BARAcountName
+            For Each objAccountName In mCol.Values
+                If objAccountName.Parent = ParentID Then
                     ' Keyed by each object's Count, so two children with the same Count value
                     ' conflict.
-                    FindAllChildrent.Add(objBKE)
+                    FindAllChildrent.Add(objAccountName)
                 End If
             Next
         Catch ex As Exception
@@ -304,19 +302,19 @@ Public Class BARColAcountName
             mCmd.Parameters.AddWithValue("@mvarParent", Parent)
             mCmd.CommandType = CommandType.StoredProcedure
             Reader = mCmd.ExecuteReader
-            Dim mCol As New ArrayList
+            Dim ArrRows As New ArrayList
             Do While Reader.Read
                 Dim vals(Reader.FieldCount - 1) As Object
                 Reader.GetValues(vals)
-                mCol.Add(vals)
+                ArrRows.Add(vals)
                 vals = Nothing
             Loop
             Reader.Close()
             If prg IsNot Nothing Then
-                prg.Maximum = mCol.Count
+                prg.Maximum = ArrRows.Count
                 prg.Value = 0
             End If
-            For Each Row In mCol
+            For Each Row In ArrRows
                 If GetObject(obj, Row) Then Add(obj)
                 If prg IsNot Nothing Then prg.Value += 1
                 obj = Nothing
@@ -340,15 +338,15 @@ Public Class BARColAcountName
             mCmd.Parameters.AddWithValue("@mvarParent", Parent)
             mCmd.CommandType = CommandType.StoredProcedure
             Reader = mCmd.ExecuteReader
-            Dim mCol As New ArrayList
+            Dim ArrRows As New ArrayList
             Do While Reader.Read
                 Dim vals(Reader.FieldCount - 1) As Object
                 Reader.GetValues(vals)
-                mCol.Add(vals)
+                ArrRows.Add(vals)
                 vals = Nothing
             Loop
             Reader.Close()
-            For Each Row In mCol
+            For Each Row In ArrRows
                 If GetObject(obj, Row, True) Then Add(obj)
                 obj = Nothing
             Next

@@ -714,11 +714,11 @@ Public Class BARColDetails
         ByRef cbShow As System.Windows.Forms.ComboBox _
     ) As Boolean
         Try
-            Dim mdoan As BARDetails
+            Dim mObj As BARDetails
             cbShow.Items.Clear()
-            For Each mdoan In mCol.Values
-                cbShow.Items.Add(mdoan)
-                mdoan = Nothing
+            For Each mObj In mCol.Values
+                cbShow.Items.Add(mObj)
+                mObj = Nothing
             Next
             ShowToComboBox = True
         Catch ex As Exception
@@ -735,10 +735,10 @@ Public Class BARColDetails
        ByRef ID As Integer _
     ) As BARDetails
         Try
-            Dim mdoan As BARDetails
-            For Each mdoan In Me
-                If mdoan.ID = ID Then
-                    FindByID = mdoan
+            Dim mObj As BARDetails
+            For Each mObj In Me
+                If mObj.ID = ID Then
+                    FindByID = mObj
                     Exit For
                 End If
             Next

@@ -543,19 +543,19 @@ Public Class BARDetails
     '	Comment : None
     '==========================================================================
     Public Overrides Function Load() As Boolean
-        Dim myConn As New SqlCommand
+        Dim myCommand As New SqlCommand
         Try
             Dim myReader As SqlDataReader
             ' The procedure name is built from TableName, for example "DATA_ARDetails_Load"
             ' for the default table. False is returned when GetObject cannot read the row.
-            myConn.CommandText = TableName & "_Load"
-            myConn.Connection = Me.DBWork
-            myConn.Parameters.AddWithValue("@mvarID", mvarID)
-            myConn.CommandType = CommandType.StoredProcedure
-            myReader = myConn.ExecuteReader
+            myCommand.CommandText = TableName & "_Load"
+            myCommand.Connection = Me.DBWork
+            myCommand.Parameters.AddWithValue("@mvarID", mvarID)
+            myCommand.CommandType = CommandType.StoredProcedure
+            myReader = myCommand.ExecuteReader
             If Not GetObject(myReader) Then Return False
             myReader = Nothing
-            myConn = Nothing
+            myCommand = Nothing
             Return True
         Catch ex As Exception
             MessageBox.Show(ex.Message.ToString, Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Stop)
@@ -569,17 +569,17 @@ Public Class BARDetails
     '==========================================================================
     Public Overrides Function Load(ByRef IsAccess As Boolean) As Boolean
         ' IsAccess is not read here; it only selects this overload.
-        Dim myConn As New System.Data.OleDb.OleDbCommand
+        Dim myCommand As New System.Data.OleDb.OleDbCommand
         Try
             Dim myReader As System.Data.OleDb.OleDbDataReader
-            myConn.CommandText = TableName & "_Load"
-            myConn.Connection = Me.ACCWork
-            myConn.Parameters.AddWithValue("@mvarID", mvarID)
-            myConn.CommandType = CommandType.StoredProcedure
-            myReader = myConn.ExecuteReader
+            myCommand.CommandText = TableName & "_Load"
+            myCommand.Connection = Me.ACCWork
+            myCommand.Parameters.AddWithValue("@mvarID", mvarID)
+            myCommand.CommandType = CommandType.StoredProcedure
+            myReader = myCommand.ExecuteReader
             If Not GetObject(myReader, True) Then Return False
             myReader = Nothing
-            myConn = Nothing
+            myCommand = Nothing
             Return True
         Catch ex As Exception
             MessageBox.Show(ex.Message.ToString, Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Stop)
@@ -670,21 +670,21 @@ Public Class BARDetails
             ' its default. The entry records this row's ID, the first user, the action code
             ' and the table code.
             If mvarIsSpyAction = True Then
-                Dim abc2 As New BSHotelSercurity.BSTheoDoiHanhDong
-                abc2.DBWork = Me.DBWork
-                abc2.DataIOMethod = Me.DataIOMethod
-                abc2.Parent = mvarNguoiDung
-                abc2.ObjectID = mvarID
+                Dim TheoDoiHanhDong As New BSHotelSercurity.BSTheoDoiHanhDong
+                TheoDoiHanhDong.DBWork = Me.DBWork
+                TheoDoiHanhDong.DataIOMethod = Me.DataIOMethod
+                TheoDoiHanhDong.Parent = mvarNguoiDung
+                TheoDoiHanhDong.ObjectID = mvarID
                 ' Save still holds the flag set in the update branch above. True means this
                 ' call updated an existing row, and False means it inserted one.
                 If Save = True Then
-                    abc2.ActionID = CodeOfActionLogging.Update
+                    TheoDoiHanhDong.ActionID = CodeOfActionLogging.Update
                 Else
-                    abc2.ActionID = CodeOfActionLogging.Insert
+                    TheoDoiHanhDong.ActionID = CodeOfActionLogging.Insert
                 End If
-                abc2.TableID = CodeOfTableLogging.DATA_AR_Details
-                BSHSubFunctions.GetServeDate(abc2.NgayThang, Me.DBWork)
-                abc2.Save()
+                TheoDoiHanhDong.TableID = CodeOfTableLogging.DATA_AR_Details
+                BSHSubFunctions.GetServeDate(TheoDoiHanhDong.NgayThang, Me.DBWork)
+                TheoDoiHanhDong.Save()
             End If
 
             Return True
@@ -703,7 +703,7 @@ Public Class BARDetails
     '==========================================================================
     Public Overrides Function Save(ByRef IsAccess As Boolean) As Boolean
         Dim myCommand As New System.Data.OleDb.OleDbCommand
-        Dim myCommandI As System.Data.OleDb.OleDbCommand
+        Dim myGetIDCommand As System.Data.OleDb.OleDbCommand
         ' The Access path uses no transaction and writes no action log entry. On insert no key
         ' parameter is sent, and the new key is fetched after the command runs.
         If mvarID = 0 Then
@@ -754,19 +754,19 @@ Public Class BARDetails
         Try
             myCommand.ExecuteNonQuery()
             If mvarID = 0 Then
-                myCommandI = New System.Data.OleDb.OleDbCommand
-                myCommandI.Connection = Me.ACCWork
+                myGetIDCommand = New System.Data.OleDb.OleDbCommand
+                myGetIDCommand.Connection = Me.ACCWork
                 ' @@IDENTITY returns the last key generated on this connection. It must
                 ' therefore run on ACCWork right after the insert, with no other insert on
                 ' that connection in between.
-                myCommandI.CommandText = "SELECT @@IDENTITY "
+                myGetIDCommand.CommandText = "SELECT @@IDENTITY "
                 Try
-                    mvarID = myCommandI.ExecuteScalar
-                    myCommandI = Nothing
+                    mvarID = myGetIDCommand.ExecuteScalar
+                    myGetIDCommand = Nothing
                 Catch ex As Exception
                     ' If the key cannot be read, a message is shown and mvarID stays 0. The
                     ' outer call still returns True.
-                    myCommandI = Nothing
+                    myGetIDCommand = Nothing
                     MessageBox.Show(ex.Message.ToString & "Can't get object's ID after inserted to database", Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Stop)
                 End Try
             End If
@@ -780,20 +780,20 @@ Public Class BARDetails
     '=====================================================================
     Public Function ShowToListView(ByRef Lv As Object) As Boolean
         Try
-            Dim XXObj As ListView
+            Dim myListView As ListView
             Dim Lvs As ListViewItem
             If TypeOf Lv Is ListView Then
-                XXObj = Lv
-                Lvs = XXObj.Items.Add("")
+                myListView = Lv
+                Lvs = myListView.Items.Add("")
                 ' This adds one sub-item per column on top of the item's own text. A list with
                 ' 8 columns therefore gets items with 9 text slots, and the Select below fills
                 ' only the first Columns.Count of them.
-                For i As Integer = 1 To XXObj.Columns.Count
+                For i As Integer = 1 To myListView.Columns.Count
                     Lvs.SubItems.Add("")
                 Next
             Else
                 Lvs = Lv
-                XXObj = Lvs.ListView
+                myListView = Lvs.ListView
             End If
             With Lvs
                 ' Tag holds this object so the caller can get it back from a selected row.
@@ -801,7 +801,7 @@ Public Class BARDetails
                 ' The column count decides how many fields are written. With no columns or
                 ' more than 8, only Tag is set. Column index 5 shows Debit alone; Credit is
                 ' not shown.
-                Select Case XXObj.Columns.Count
+                Select Case myListView.Columns.Count
                     Case 1 'NGHIỆP VỤ
                         .Text = mvarAccountName.AccountName
                     Case 2 'SỐ MÃ NGHIỆP VỤ
@@ -852,7 +852,7 @@ Public Class BARDetails
                 End Select
             End With
             Lvs = Nothing
-            XXObj = Nothing
+            myListView = Nothing
             Return True
         Catch ex As Exception
             MessageBox.Show(ex.Message.ToString, Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Stop)
@@ -862,22 +862,22 @@ Public Class BARDetails
 
     Public Function ShowToListView(ByRef Lv As Object, ByVal nPos As Integer) As Boolean
         Try
-            Dim XXObj As ListView
+            Dim myListView As ListView
             Dim Lvs As ListViewItem
             If TypeOf Lv Is ListView Then
-                XXObj = Lv
+                myListView = Lv
                 ' nPos must index an existing row whose sub-items already exist; this overload
                 ' adds none.
-                Lvs = XXObj.Items(nPos)
+                Lvs = myListView.Items(nPos)
             Else
                 Lvs = Lv
-                XXObj = Lvs.ListView
+                myListView = Lvs.ListView
             End If
             With Lvs
                 .Tag = Me
                 ' The same column-count rule as the first overload applies: each count fills
                 ' that many fields, and counts above 8 fill none.
-                Select Case XXObj.Columns.Count
+                Select Case myListView.Columns.Count
                     Case 1 'NGHIỆP VỤ
                         .Text = mvarAccountName.AccountName
                     Case 2 'SỐ MÃ NGHIỆP VỤ
@@ -928,7 +928,7 @@ Public Class BARDetails
                 End Select
             End With
             Lvs = Nothing
-            XXObj = Nothing
+            myListView = Nothing
             Return True
         Catch ex As Exception
             MessageBox.Show(ex.Message.ToString, Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Stop)
@@ -963,28 +963,28 @@ Public Class BARDetails
     '	Comment : None
     '==========================================================================
     Public Overrides Function Delete() As Boolean
-        Dim myConn As New SqlCommand
+        Dim myCommand As New SqlCommand
         ' A row with ID 0 was never stored, so True is returned without touching the database.
         If mvarID <> 0 Then
-            myConn = New SqlCommand
-            myConn.CommandText = TableName & "_Delete"
-            myConn.Connection = Me.DBWork
-            myConn.CommandType = CommandType.StoredProcedure
-            myConn.Parameters.AddWithValue("@mvarID", mvarID)
+            myCommand = New SqlCommand
+            myCommand.CommandText = TableName & "_Delete"
+            myCommand.Connection = Me.DBWork
+            myCommand.CommandType = CommandType.StoredProcedure
+            myCommand.Parameters.AddWithValue("@mvarID", mvarID)
             Try
-                myConn.ExecuteNonQuery()
+                myCommand.ExecuteNonQuery()
                 ' The entry is logged only after the delete command succeeds, with the Delete
                 ' action code and this row's ID.
                 If mvarIsSpyAction = True Then
-                    Dim abc2 As New BSHotelSercurity.BSTheoDoiHanhDong
-                    abc2.DBWork = Me.DBWork
-                    abc2.DataIOMethod = Me.DataIOMethod
-                    abc2.Parent = mvarNguoiDung
-                    abc2.ObjectID = mvarID
-                    abc2.ActionID = CodeOfActionLogging.Delete
-                    abc2.TableID = CodeOfTableLogging.DATA_AR_Details
-                    BSHSubFunctions.GetServeDate(abc2.NgayThang, Me.DBWork)
-                    abc2.Save()
+                    Dim TheoDoiHanhDong As New BSHotelSercurity.BSTheoDoiHanhDong
+                    TheoDoiHanhDong.DBWork = Me.DBWork
+                    TheoDoiHanhDong.DataIOMethod = Me.DataIOMethod
+                    TheoDoiHanhDong.Parent = mvarNguoiDung
+                    TheoDoiHanhDong.ObjectID = mvarID
+                    TheoDoiHanhDong.ActionID = CodeOfActionLogging.Delete
+                    TheoDoiHanhDong.TableID = CodeOfTableLogging.DATA_AR_Details
+                    BSHSubFunctions.GetServeDate(TheoDoiHanhDong.NgayThang, Me.DBWork)
+                    TheoDoiHanhDong.Save()
                 End If
                 Return True
             Catch ex As Exception
@@ -993,7 +993,7 @@ Public Class BARDetails
         Else
             Return True
         End If
-        myConn = Nothing
+        myCommand = Nothing
     End Function
     '	Purpose : Delete object from Access table.
     '	Input : None
@@ -1002,17 +1002,17 @@ Public Class BARDetails
     '	Comment : None
     '==========================================================================
     Public Overrides Function Delete(ByRef IsAccess As Boolean) As Boolean
-        Dim myConn As New System.Data.OleDb.OleDbCommand
+        Dim myCommand As New System.Data.OleDb.OleDbCommand
         ' A row with ID 0 returns True without a call. The Access path writes no action log
         ' entry.
         If mvarID <> 0 Then
-            myConn = New System.Data.OleDb.OleDbCommand
-            myConn.CommandText = TableName & "_Delete"
-            myConn.Connection = Me.ACCWork
-            myConn.CommandType = CommandType.StoredProcedure
-            myConn.Parameters.AddWithValue("@mvarID", mvarID)
+            myCommand = New System.Data.OleDb.OleDbCommand
+            myCommand.CommandText = TableName & "_Delete"
+            myCommand.Connection = Me.ACCWork
+            myCommand.CommandType = CommandType.StoredProcedure
+            myCommand.Parameters.AddWithValue("@mvarID", mvarID)
             Try
-                myConn.ExecuteNonQuery()
+                myCommand.ExecuteNonQuery()
                 Return True
             Catch ex As Exception
                 MessageBox.Show(ex.Message.ToString, Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Stop)
@@ -1021,21 +1021,21 @@ Public Class BARDetails
         Else
             Return True
         End If
-        myConn = Nothing
+        myCommand = Nothing
     End Function
 
     Public Function DeleteByParent() As Boolean
-        Dim myConn As New SqlCommand
+        Dim myCommand As New SqlCommand
         ' A Parent of 0 skips the call. The procedure is given only mvarParent. It
         ' removes whatever the _Delete_ByParent procedure matches for that parent.
         If mvarParent <> 0 Then
-            myConn = New SqlCommand
-            myConn.CommandText = TableName & "_Delete_ByParent"
-            myConn.Connection = Me.DBWork
-            myConn.CommandType = CommandType.StoredProcedure
-            myConn.Parameters.AddWithValue("@mvarParent", mvarParent)
+            myCommand = New SqlCommand
+            myCommand.CommandText = TableName & "_Delete_ByParent"
+            myCommand.Connection = Me.DBWork
+            myCommand.CommandType = CommandType.StoredProcedure
+            myCommand.Parameters.AddWithValue("@mvarParent", mvarParent)
             Try
-                myConn.ExecuteNonQuery()
+                myCommand.ExecuteNonQuery()
                 Return True
             Catch ex As Exception
                 MessageBox.Show(ex.Message.ToString, Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Stop)
@@ -1043,21 +1043,21 @@ Public Class BARDetails
         Else
             Return True
         End If
-        myConn = Nothing
+        myCommand = Nothing
     End Function
 
     Public Function DeleteByParent(ByRef IsAccess As Boolean) As Boolean
-        Dim myConn As New System.Data.OleDb.OleDbCommand
+        Dim myCommand As New System.Data.OleDb.OleDbCommand
         ' A Parent of 0 skips the call; the rows removed are chosen by mvarParent on
         ' the Access connection.
         If mvarParent <> 0 Then
-            myConn = New System.Data.OleDb.OleDbCommand
-            myConn.CommandText = TableName & "_Delete_ByParent"
-            myConn.Connection = Me.ACCWork
-            myConn.CommandType = CommandType.StoredProcedure
-            myConn.Parameters.AddWithValue("@mvarParent", mvarParent)
+            myCommand = New System.Data.OleDb.OleDbCommand
+            myCommand.CommandText = TableName & "_Delete_ByParent"
+            myCommand.Connection = Me.ACCWork
+            myCommand.CommandType = CommandType.StoredProcedure
+            myCommand.Parameters.AddWithValue("@mvarParent", mvarParent)
             Try
-                myConn.ExecuteNonQuery()
+                myCommand.ExecuteNonQuery()
                 Return True
             Catch ex As Exception
                 MessageBox.Show(ex.Message.ToString, Me.Title, MessageBoxButtons.OK, MessageBoxIcon.Stop)
@@ -1066,7 +1066,7 @@ Public Class BARDetails
         Else
             Return True
         End If
-        myConn = Nothing
+        myCommand = Nothing
     End Function
 
     Public Sub New()

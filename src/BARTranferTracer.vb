@@ -159,7 +159,7 @@ Public Class BARTranferTracer
     '###################################################################
     Public Overrides Function Save() As Boolean
         Dim cm As New SqlClient.SqlCommand
-        Dim blnNotSpy As Boolean
+        Dim blnUpdate As Boolean
         ' An ID of 0 marks an entry that was never saved. The insert procedure returns the new
         ' identity through the output parameter, which is read back after execution.
         If mvarID = 0 Then
@@ -170,7 +170,7 @@ Public Class BARTranferTracer
             cm.Parameters("@mvarID").Direction = ParameterDirection.Output
         Else
             ' Set only on the update path, so the audit entry can tell an update from an insert.
-            blnNotSpy = True
+            blnUpdate = True
             'Write over existing row
             cm.Parameters.AddWithValue("@mvarID", mvarID)
             cm.CommandText = TableName & "_Update"
@@ -209,7 +209,7 @@ Public Class BARTranferTracer
 
 
                 ' Action 4 is recorded for an update and 1 for an insert.
-                If blnNotSpy Then
+                If blnUpdate Then
                     mySpy.ActionID = 4
                 Else
                     mySpy.ActionID = 1
