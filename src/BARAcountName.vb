@@ -13,9 +13,9 @@ Public Class BARAcountName
     Private mvarID, mvarParent, mvarParentMe As Integer
     Private mvarAccountName As String = ""
     Private mvarAccountNumber As String = ""
-    Private mvarAccountType As New BLData60.BLIndex("DMUC_CHPhanLoaiKhachHang")
+    Private mvarAccountType As New BLData60.BLIndex(TABLE_PhanLoaiKhachHang)
     Private mvarCreditLimit As Double
-    Private mvarAccountCurrentcy As New BLData60.BLIndex("DMUC_CHDonViTienTe")
+    Private mvarAccountCurrentcy As New BLData60.BLIndex(TABLE_DonViTienTe)
     Private mvarContact As String = ""
     Private mvarPhone As String = ""
     Private mvarFax As String = ""
@@ -27,11 +27,11 @@ Public Class BARAcountName
     ''' Dates start at 1 January 1900 rather than Date.MinValue, so a never-set date still has a
     ''' definite value when it is sent as a parameter.
     ''' </summary>
-    Private mvarLastRemiderSent As Date = New Date(1900, 1, 1)
+    Private mvarLastRemiderSent As Date = ZENLETEC_MIN_DATE
     Private mvarLastReminderText As String = ""
     Private mvarNguoiDung As New BNH_SECURYTY05.BSNguoiDung
     Private mvarCapDo As Integer
-    Private mvarTGTN As Date = New Date(1900, 1, 1)
+    Private mvarTGTN As Date = ZENLETEC_MIN_DATE
     ''' <summary>
     ''' The numeric values are what Save stores and what GetObject and CheckStatus read back, so
     ''' they must not be renumbered.
@@ -44,7 +44,7 @@ Public Class BARAcountName
     Private mvarStatus As TypeStatus
     Private mvarFlagType As Integer
     Private mvarNguoiDung2 As New BNH_SECURYTY05.BSNguoiDung
-    Private mvarTGTN2 As Date = New Date(1900, 1, 1)
+    Private mvarTGTN2 As Date = ZENLETEC_MIN_DATE
     Private mvarCode As String = ""
     Private mvarCode1 As String = ""
     Private mvarStore As Double
@@ -369,15 +369,15 @@ Public Class BARAcountName
                 mvarARTax = IIf(myReader.IsDBNull(12), "", myReader.GetValue(12))
                 mvarIncludeBactch = IIf(myReader.IsDBNull(13), False, myReader.GetValue(13))
                 mvarPermanentAccount = IIf(myReader.IsDBNull(14), False, myReader.GetValue(14))
-                mvarLastRemiderSent = IIf(myReader.IsDBNull(15), #1/1/1900#, myReader.GetValue(15))
+                mvarLastRemiderSent = IIf(myReader.IsDBNull(15), ZENLETEC_MIN_DATE, myReader.GetValue(15))
                 mvarLastReminderText = IIf(myReader.IsDBNull(16), "", myReader.GetValue(16))
                 mvarNguoiDung.ID = IIf(myReader.IsDBNull(17), 0, myReader.GetValue(17))
                 mvarCapDo = IIf(myReader.IsDBNull(18), 0, myReader.GetValue(18))
-                mvarTGTN = IIf(myReader.IsDBNull(19), #1/1/1900#, myReader.GetValue(19))
+                mvarTGTN = IIf(myReader.IsDBNull(19), ZENLETEC_MIN_DATE, myReader.GetValue(19))
                 mvarStatus = IIf(myReader.IsDBNull(20), 0, myReader.GetValue(20))
                 mvarFlagType = IIf(myReader.IsDBNull(21), 0, myReader.GetValue(21))
                 mvarNguoiDung2.ID = IIf(myReader.IsDBNull(22), 0, myReader.GetValue(22))
-                mvarTGTN2 = IIf(myReader.IsDBNull(23), #1/1/1900#, myReader.GetValue(23))
+                mvarTGTN2 = IIf(myReader.IsDBNull(23), ZENLETEC_MIN_DATE, myReader.GetValue(23))
                 mvarCode = IIf(myReader.IsDBNull(24), "", myReader.GetValue(24))
                 mvarCode1 = IIf(myReader.IsDBNull(25), "", myReader.GetValue(25))
                 mvarStore = IIf(myReader.IsDBNull(26), 0, myReader.GetValue(26))
@@ -430,15 +430,15 @@ Public Class BARAcountName
                 mvarARTax = IIf(myReader.IsDBNull(12), "", myReader.GetValue(12))
                 mvarIncludeBactch = IIf(myReader.IsDBNull(13), False, myReader.GetValue(13))
                 mvarPermanentAccount = IIf(myReader.IsDBNull(14), False, myReader.GetValue(14))
-                mvarLastRemiderSent = IIf(myReader.IsDBNull(15), #1/1/1900#, myReader.GetValue(15))
+                mvarLastRemiderSent = IIf(myReader.IsDBNull(15), ZENLETEC_MIN_DATE, myReader.GetValue(15))
                 mvarLastReminderText = IIf(myReader.IsDBNull(16), "", myReader.GetValue(16))
                 mvarNguoiDung.ID = IIf(myReader.IsDBNull(17), 0, myReader.GetValue(17))
                 mvarCapDo = IIf(myReader.IsDBNull(18), 0, myReader.GetValue(18))
-                mvarTGTN = IIf(myReader.IsDBNull(19), #1/1/1900#, myReader.GetValue(19))
+                mvarTGTN = IIf(myReader.IsDBNull(19), ZENLETEC_MIN_DATE, myReader.GetValue(19))
                 mvarStatus = IIf(myReader.IsDBNull(20), 0, myReader.GetValue(20))
                 mvarFlagType = IIf(myReader.IsDBNull(21), 0, myReader.GetValue(21))
                 mvarNguoiDung2.ID = IIf(myReader.IsDBNull(22), 0, myReader.GetValue(22))
-                mvarTGTN2 = IIf(myReader.IsDBNull(23), #1/1/1900#, myReader.GetValue(23))
+                mvarTGTN2 = IIf(myReader.IsDBNull(23), ZENLETEC_MIN_DATE, myReader.GetValue(23))
                 mvarCode = IIf(myReader.IsDBNull(24), "", myReader.GetValue(24))
                 mvarCode1 = IIf(myReader.IsDBNull(25), "", myReader.GetValue(25))
                 mvarStore = IIf(myReader.IsDBNull(26), 0, myReader.GetValue(26))
@@ -687,7 +687,7 @@ Public Class BARAcountName
         MyBase.New()
         mvarCount += 1
         mvarCountMe = mvarCount
-        Me.TableName = "DATA_ARAcountName"
+        Me.TableName = TABLE_AR_AccountName
     End Sub
 
     ''' <summary>
@@ -698,7 +698,7 @@ Public Class BARAcountName
         MyBase.New()
         mvarCount += 1
         mvarCountMe = mvarCount
-        Me.TableName = "DATA_ARAcountName"
+        Me.TableName = TABLE_AR_AccountName
         Me.TableName = Table
     End Sub
 
@@ -863,7 +863,7 @@ Public Class BARAcountName
             myDBWCommand = Nothing
             Return CheckExistsByParentMe
         Catch ex As Exception
-            Return -1 'Condition error
+            Return ZENLETEC_ERR_CODE 'Condition error
         End Try
     End Function
 
@@ -891,13 +891,13 @@ Public Class BARAcountName
             Catch ex As Exception
                 ' -1 is not a TypeStatus member, so callers must test for it before treating the
                 ' result as a status.
-                CheckStatus = -1 'Condition error
+                CheckStatus = ZENLETEC_ERR_CODE 'Condition error
             End Try
 
             myDBWCommand = Nothing
             Return CheckStatus
         Catch ex As Exception
-            Return -1 'Condition error
+            Return ZENLETEC_ERR_CODE 'Condition error
         End Try
     End Function
 

@@ -82,15 +82,15 @@ Public Class BARColAcountName
             mObj.ARTax = IIf(IsDBNull(mRow(12)), "", mRow(12))
             mObj.IncludeBactch = IIf(IsDBNull(mRow(13)), 0, mRow(13))
             mObj.PermanentAccount = IIf(IsDBNull(mRow(14)), 0, mRow(14))
-            mObj.LastRemiderSent = IIf(IsDBNull(mRow(15)), #1/1/1900#, mRow(15))
+            mObj.LastRemiderSent = IIf(IsDBNull(mRow(15)), ZENLETEC_MIN_DATE, mRow(15))
             mObj.LastReminderText = IIf(IsDBNull(mRow(16)), "", mRow(16))
             mObj.NguoiDung.ID = IIf(IsDBNull(mRow(17)), 0, mRow(17))
             mObj.CapDo = IIf(IsDBNull(mRow(18)), 0, mRow(18))
-            mObj.TGTN = IIf(IsDBNull(mRow(19)), #1/1/1900#, mRow(19))
+            mObj.TGTN = IIf(IsDBNull(mRow(19)), ZENLETEC_MIN_DATE, mRow(19))
             mObj.Status = IIf(IsDBNull(mRow(20)), 0, mRow(20))
             mObj.FlagType = IIf(IsDBNull(mRow(21)), 0, mRow(21))
             mObj.NguoiDung2.ID = IIf(IsDBNull(mRow(22)), 0, mRow(22))
-            mObj.TGTN2 = IIf(IsDBNull(mRow(23)), #1/1/1900#, mRow(23))
+            mObj.TGTN2 = IIf(IsDBNull(mRow(23)), ZENLETEC_MIN_DATE, mRow(23))
             mObj.Code = IIf(IsDBNull(mRow(24)), "", mRow(24))
             mObj.Code1 = IIf(IsDBNull(mRow(25)), "", mRow(25))
             mObj.Store = IIf(IsDBNull(mRow(26)), 0, mRow(26))
@@ -153,15 +153,15 @@ Public Class BARColAcountName
             mObj.ARTax = IIf(IsDBNull(mRow(12)), "", mRow(12))
             mObj.IncludeBactch = IIf(IsDBNull(mRow(13)), 0, mRow(13))
             mObj.PermanentAccount = IIf(IsDBNull(mRow(14)), 0, mRow(14))
-            mObj.LastRemiderSent = IIf(IsDBNull(mRow(15)), #1/1/1900#, mRow(15))
+            mObj.LastRemiderSent = IIf(IsDBNull(mRow(15)), ZENLETEC_MIN_DATE, mRow(15))
             mObj.LastReminderText = IIf(IsDBNull(mRow(16)), "", mRow(16))
             mObj.NguoiDung.ID = IIf(IsDBNull(mRow(17)), 0, mRow(17))
             mObj.CapDo = IIf(IsDBNull(mRow(18)), 0, mRow(18))
-            mObj.TGTN = IIf(IsDBNull(mRow(19)), #1/1/1900#, mRow(19))
+            mObj.TGTN = IIf(IsDBNull(mRow(19)), ZENLETEC_MIN_DATE, mRow(19))
             mObj.Status = IIf(IsDBNull(mRow(20)), 0, mRow(20))
             mObj.FlagType = IIf(IsDBNull(mRow(21)), 0, mRow(21))
             mObj.NguoiDung2.ID = IIf(IsDBNull(mRow(22)), 0, mRow(22))
-            mObj.TGTN2 = IIf(IsDBNull(mRow(23)), #1/1/1900#, mRow(23))
+            mObj.TGTN2 = IIf(IsDBNull(mRow(23)), ZENLETEC_MIN_DATE, mRow(23))
             mObj.Code = IIf(IsDBNull(mRow(24)), "", mRow(24))
             mObj.Code1 = IIf(IsDBNull(mRow(25)), "", mRow(25))
             mObj.Store = IIf(IsDBNull(mRow(26)), 0, mRow(26))
@@ -472,11 +472,11 @@ Public Class BARColAcountName
     End Sub
     Public Sub New()
         MyBase.New()
-        TableName = "DATA_ARAcountName"
+        TableName = TABLE_AR_AccountName
     End Sub
     Public Sub New(ByVal Table As String)
         MyBase.New()
-        TableName = "DATA_ARAcountName"
+        TableName = TABLE_AR_AccountName
         ' The given name replaces the default, even when it is Nothing or empty.
         TableName = Table
     End Sub

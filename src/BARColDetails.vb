@@ -140,7 +140,7 @@ Public Class BARColDetails
             mObj.Debitor = IIf(Not IsDBNull(mRow(5)), mRow(5), 0)
             ' Both take column 5, so an imported line starts with DebitorOrigin equal to Debitor.
             mObj.DebitorOrigin = IIf(Not IsDBNull(mRow(5)), mRow(5), 0)
-            mObj.NgayThang = IIf(Not IsDBNull(mRow(6)), mRow(6), #1/1/1900#)
+            mObj.NgayThang = IIf(Not IsDBNull(mRow(6)), mRow(6), ZENLETEC_MIN_DATE)
             mObj.Debit = IIf(Not IsDBNull(mRow(7)), mRow(7), 0)
             ' Math.Round rounds a midpoint to the even digit, so 10.125 becomes 10.12 and 10.135
             ' becomes 10.14.
@@ -176,7 +176,7 @@ Public Class BARColDetails
             mObj.Debitor = IIf(Not IsDBNull(mRow(6)), mRow(6), 0)
             mObj.DebitorOrigin = IIf(Not IsDBNull(mRow(7)), mRow(7), 0)
             mObj.GuestName = IIf(Not IsDBNull(mRow(8)), mRow(8), "")
-            mObj.NgayThang = IIf(Not IsDBNull(mRow(9)), mRow(9), #1/1/1900#)
+            mObj.NgayThang = IIf(Not IsDBNull(mRow(9)), mRow(9), ZENLETEC_MIN_DATE)
             mObj.Description = IIf(Not IsDBNull(mRow(10)), mRow(10), "")
             mObj.Debit = IIf(Not IsDBNull(mRow(11)), mRow(11), 0)
             mObj.Credit = IIf(Not IsDBNull(mRow(12)), mRow(12), 0)
@@ -184,9 +184,9 @@ Public Class BARColDetails
             mObj.TypeCode = IIf(Not IsDBNull(mRow(14)), mRow(14), 0)
             mObj.NguoiDung.ID = IIf(Not IsDBNull(mRow(15)), mRow(15), 0)
             mObj.CapDo = IIf(Not IsDBNull(mRow(16)), mRow(16), 0)
-            mObj.TGTN = IIf(Not IsDBNull(mRow(17)), mRow(17), #1/1/1900#)
+            mObj.TGTN = IIf(Not IsDBNull(mRow(17)), mRow(17), ZENLETEC_MIN_DATE)
             mObj.NguoiDung2.ID = IIf(Not IsDBNull(mRow(18)), mRow(18), 0)
-            mObj.TGTN2 = IIf(Not IsDBNull(mRow(19)), mRow(19), #1/1/1900#)
+            mObj.TGTN2 = IIf(Not IsDBNull(mRow(19)), mRow(19), ZENLETEC_MIN_DATE)
             mObj.GhiChu = IIf(Not IsDBNull(mRow(20)), mRow(20), "")
             mObj.Invoice = IIf(Not IsDBNull(mRow(21)), mRow(21), "")
             mObj.FlagType = IIf(Not IsDBNull(mRow(22)), mRow(22), 0)
@@ -280,8 +280,8 @@ Public Class BARColDetails
         End Try
     End Function
 
-    Public Function ImportAllFromFO(Optional ByVal dNgayDau As Date = #1/1/1900#, _
-                                    Optional ByVal dNgayCuoi As Date = #1/1/1900#, _
+    Public Function ImportAllFromFO(Optional ByVal dNgayDau As Date = ZENLETEC_MIN_DATE, _
+                                    Optional ByVal dNgayCuoi As Date = ZENLETEC_MIN_DATE, _
                                     Optional ByRef prg As Object = Nothing) As Boolean
         Dim cmdTemp As New SqlClient.SqlCommand
         Dim drTemp As SqlClient.SqlDataReader
@@ -693,7 +693,7 @@ Public Class BARColDetails
 
     Public Sub New()
         MyBase.New()
-        Me.TableName = "DATA_ARDetails"
+        Me.TableName = TABLE_AR_Details
     End Sub
 
     ''' <summary>
@@ -702,7 +702,7 @@ Public Class BARColDetails
     ''' </summary>
     Public Sub New(ByVal Table As String)
         MyBase.New()
-        Me.TableName = "DATA_ARDetails"
+        Me.TableName = TABLE_AR_Details
         Me.TableName = Table
     End Sub
 

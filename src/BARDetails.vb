@@ -98,7 +98,7 @@ Public Class BARDetails
     ''' <summary>
     ''' The date fields start at 1/1/1900, and that value is sent by Save if they are never set.
     ''' </summary>
-    Private mvarNgayThang As Date = #1/1/1900#
+    Private mvarNgayThang As Date = ZENLETEC_MIN_DATE
     Private mvarDescription As String = ""
     Private mvarDebit As Double
     Private mvarCredit As Double
@@ -106,9 +106,9 @@ Public Class BARDetails
     Private mvarTypeCode As TypeCodeDetails
     Private mvarNguoiDung As New BSNguoiDung
     Private mvarCapDo As Integer
-    Private mvarTGTN As Date = #1/1/1900#
+    Private mvarTGTN As Date = ZENLETEC_MIN_DATE
     Private mvarNguoiDung2 As New BSNguoiDung
-    Private mvarTGTN2 As Date = #1/1/1900#
+    Private mvarTGTN2 As Date = ZENLETEC_MIN_DATE
     Private mvarGhiChu As String = ""
     Private mvarInvoice As String = ""
     Private mvarStatus As TypeStatus
@@ -425,7 +425,7 @@ Public Class BARDetails
                 mvarDebitor = IIf(myReader.IsDBNull(6), 0, myReader.GetValue(6))
                 mvarDebitorOrigin = IIf(myReader.IsDBNull(7), 0, myReader.GetValue(7))
                 mvarGuestName = IIf(myReader.IsDBNull(8), "", myReader.GetValue(8))
-                mvarNgayThang = IIf(myReader.IsDBNull(9), #1/1/1900#, myReader.GetValue(9))
+                mvarNgayThang = IIf(myReader.IsDBNull(9), ZENLETEC_MIN_DATE, myReader.GetValue(9))
                 mvarDescription = IIf(myReader.IsDBNull(10), "", myReader.GetValue(10))
                 mvarDebit = IIf(myReader.IsDBNull(11), 0, myReader.GetValue(11))
                 mvarCredit = IIf(myReader.IsDBNull(12), 0, myReader.GetValue(12))
@@ -433,9 +433,9 @@ Public Class BARDetails
                 mvarTypeCode = IIf(myReader.IsDBNull(14), 0, myReader.GetValue(14))
                 mvarNguoiDung.ID = IIf(myReader.IsDBNull(15), 0, myReader.GetValue(15))
                 mvarCapDo = IIf(myReader.IsDBNull(16), 0, myReader.GetValue(16))
-                mvarTGTN = IIf(myReader.IsDBNull(17), #1/1/1900#, myReader.GetValue(17))
+                mvarTGTN = IIf(myReader.IsDBNull(17), ZENLETEC_MIN_DATE, myReader.GetValue(17))
                 mvarNguoiDung2.ID = IIf(myReader.IsDBNull(18), 0, myReader.GetValue(18))
-                mvarTGTN2 = IIf(myReader.IsDBNull(19), #1/1/1900#, myReader.GetValue(19))
+                mvarTGTN2 = IIf(myReader.IsDBNull(19), ZENLETEC_MIN_DATE, myReader.GetValue(19))
                 mvarGhiChu = IIf(myReader.IsDBNull(20), "", myReader.GetValue(20))
                 mvarInvoice = IIf(myReader.IsDBNull(21), "", myReader.GetValue(21))
                 mvarStatus = IIf(myReader.IsDBNull(22), 0, myReader.GetValue(22))
@@ -492,7 +492,7 @@ Public Class BARDetails
                 mvarDebitor = IIf(myReader.IsDBNull(6), 0, myReader.GetValue(6))
                 mvarDebitorOrigin = IIf(myReader.IsDBNull(7), 0, myReader.GetValue(7))
                 mvarGuestName = IIf(myReader.IsDBNull(8), "", myReader.GetValue(8))
-                mvarNgayThang = IIf(myReader.IsDBNull(9), #1/1/1900#, myReader.GetValue(9))
+                mvarNgayThang = IIf(myReader.IsDBNull(9), ZENLETEC_MIN_DATE, myReader.GetValue(9))
                 mvarDescription = IIf(myReader.IsDBNull(10), "", myReader.GetValue(10))
                 mvarDebit = IIf(myReader.IsDBNull(11), 0, myReader.GetValue(11))
                 mvarCredit = IIf(myReader.IsDBNull(12), 0, myReader.GetValue(12))
@@ -500,9 +500,9 @@ Public Class BARDetails
                 mvarTypeCode = IIf(myReader.IsDBNull(14), 0, myReader.GetValue(14))
                 mvarNguoiDung.ID = IIf(myReader.IsDBNull(15), 0, myReader.GetValue(15))
                 mvarCapDo = IIf(myReader.IsDBNull(16), 0, myReader.GetValue(16))
-                mvarTGTN = IIf(myReader.IsDBNull(17), #1/1/1900#, myReader.GetValue(17))
+                mvarTGTN = IIf(myReader.IsDBNull(17), ZENLETEC_MIN_DATE, myReader.GetValue(17))
                 mvarNguoiDung2.ID = IIf(myReader.IsDBNull(18), 0, myReader.GetValue(18))
-                mvarTGTN2 = IIf(myReader.IsDBNull(19), #1/1/1900#, myReader.GetValue(19))
+                mvarTGTN2 = IIf(myReader.IsDBNull(19), ZENLETEC_MIN_DATE, myReader.GetValue(19))
                 mvarGhiChu = IIf(myReader.IsDBNull(20), "", myReader.GetValue(20))
                 mvarInvoice = IIf(myReader.IsDBNull(21), "", myReader.GetValue(21))
                 mvarStatus = IIf(myReader.IsDBNull(22), 0, myReader.GetValue(22))
@@ -831,14 +831,14 @@ Public Class BARDetails
                         ' With 1234.5 this format gives "1,234.50". With zero it gives ".00",
                         ' since # prints no leading zero. The separators follow the current
                         ' culture.
-                        .SubItems(5).Text = mvarDebit.ToString("###,###,###,###.00")
+                        .SubItems(5).Text = mvarDebit.ToString(FORMAT_NUMBER)
                     Case 7 'OTHER
                         .Text = mvarAccountName.AccountName
                         .SubItems(1).Text = mvarAccountName.AccountNumber
                         .SubItems(2).Text = mvarGuestName
                         .SubItems(3).Text = mvarNgayThang.Date
                         .SubItems(4).Text = mvarNgayThang.Hour & ":" & mvarNgayThang.Minute
-                        .SubItems(5).Text = mvarDebit.ToString("###,###,###,###.00")
+                        .SubItems(5).Text = mvarDebit.ToString(FORMAT_NUMBER)
                         .SubItems(6).Text = mvarAdjustment
                     Case 8 'OTHER
                         .Text = mvarAccountName.AccountName
@@ -846,7 +846,7 @@ Public Class BARDetails
                         .SubItems(2).Text = mvarGuestName
                         .SubItems(3).Text = mvarNgayThang.Date
                         .SubItems(4).Text = mvarNgayThang.Hour & ":" & mvarNgayThang.Minute
-                        .SubItems(5).Text = mvarDebit.ToString("###,###,###,###.00")
+                        .SubItems(5).Text = mvarDebit.ToString(FORMAT_NUMBER)
                         .SubItems(6).Text = mvarAdjustment
                         .SubItems(7).Text = mvarInvoice
                 End Select
@@ -906,14 +906,14 @@ Public Class BARDetails
                         .SubItems(4).Text = mvarNgayThang.Hour & ":" & mvarNgayThang.Minute
                         ' Using the format above, 1234.5 gives "1,234.50" and zero gives
                         ' ".00".
-                        .SubItems(5).Text = mvarDebit.ToString("###,###,###,###.00")
+                        .SubItems(5).Text = mvarDebit.ToString(FORMAT_NUMBER)
                     Case 7 'OTHER
                         .Text = mvarAccountName.AccountName
                         .SubItems(1).Text = mvarAccountName.AccountNumber
                         .SubItems(2).Text = mvarGuestName
                         .SubItems(3).Text = mvarNgayThang.Date
                         .SubItems(4).Text = mvarNgayThang.Hour & ":" & mvarNgayThang.Minute
-                        .SubItems(5).Text = mvarDebit.ToString("###,###,###,###.00")
+                        .SubItems(5).Text = mvarDebit.ToString(FORMAT_NUMBER)
                         .SubItems(6).Text = mvarAdjustment
 
                     Case 8 'OTHER
@@ -922,7 +922,7 @@ Public Class BARDetails
                         .SubItems(2).Text = mvarGuestName
                         .SubItems(3).Text = mvarNgayThang.Date
                         .SubItems(4).Text = mvarNgayThang.Hour & ":" & mvarNgayThang.Minute
-                        .SubItems(5).Text = mvarDebit.ToString("###,###,###,###.00")
+                        .SubItems(5).Text = mvarDebit.ToString(FORMAT_NUMBER)
                         .SubItems(6).Text = mvarAdjustment
                         .SubItems(7).Text = mvarInvoice
                 End Select
@@ -1076,13 +1076,13 @@ Public Class BARDetails
         mvarCountMe = mvarCount
         ' This is the default table. Every procedure called is built from it, for example
         ' "DATA_ARDetails_Insert".
-        TableName = "DATA_ARDetails"
+        TableName = TABLE_AR_Details
     End Sub
 
     Public Sub New(ByVal Table As String)
         mvarCount = mvarCount + 1
         mvarCountMe = mvarCount
-        TableName = "DATA_ARDetails"
+        TableName = TABLE_AR_Details
         ' The table passed in replaces the default, so every procedure called becomes Table
         ' plus its suffix, for example Table & "_Delete".
         TableName = Table

@@ -57,10 +57,10 @@ Public Class BARTranferTracer
             If myReader.Read Then
                 mvarID = IIf(myReader.IsDBNull(0), 0, myReader.GetValue(0))
                 mvarParent = IIf(myReader.IsDBNull(1), 0, myReader.GetValue(1))
-                mvarNgayThang = IIf(myReader.IsDBNull(2), #1/1/1900#, myReader.GetValue(2))
+                mvarNgayThang = IIf(myReader.IsDBNull(2), ZENLETEC_MIN_DATE, myReader.GetValue(2))
                 mvarNguoiDung.ID = IIf(myReader.IsDBNull(3), 0, myReader.GetValue(3))
 
-                mvarTGTN = IIf(myReader.IsDBNull(4), #1/1/1900#, myReader.GetValue(4))
+                mvarTGTN = IIf(myReader.IsDBNull(4), ZENLETEC_MIN_DATE, myReader.GetValue(4))
                 mvarGhiChu = IIf(myReader.IsDBNull(5), "", myReader.GetValue(5))
 
             End If
@@ -83,10 +83,10 @@ Public Class BARTranferTracer
             If myReader.Read Then
                 mvarID = IIf(myReader.IsDBNull(0), 0, myReader.GetValue(0))
                 mvarParent = IIf(myReader.IsDBNull(1), 0, myReader.GetValue(1))
-                mvarNgayThang = IIf(myReader.IsDBNull(2), #1/1/1900#, myReader.GetValue(2))
+                mvarNgayThang = IIf(myReader.IsDBNull(2), ZENLETEC_MIN_DATE, myReader.GetValue(2))
                 mvarNguoiDung.ID = IIf(myReader.IsDBNull(3), 0, myReader.GetValue(3))
 
-                mvarTGTN = IIf(myReader.IsDBNull(4), #1/1/1900#, myReader.GetValue(4))
+                mvarTGTN = IIf(myReader.IsDBNull(4), ZENLETEC_MIN_DATE, myReader.GetValue(4))
                 mvarGhiChu = IIf(myReader.IsDBNull(5), "", myReader.GetValue(5))
 
             End If
@@ -208,11 +208,10 @@ Public Class BARTranferTracer
                 mySpy.ObjectID = mvarID
 
 
-                ' Action 4 is recorded for an update and 1 for an insert.
                 If blnUpdate Then
-                    mySpy.ActionID = 4
+                    mySpy.ActionID = CodeOfActionLogging.Update
                 Else
-                    mySpy.ActionID = 1
+                    mySpy.ActionID = CodeOfActionLogging.Insert
                 End If
                 mySpy.TableID = 103
                 BSHSubFunctions.GetServeDate(mySpy.NgayThang, DBWork)
@@ -324,10 +323,7 @@ Public Class BARTranferTracer
         End Set
     End Property
 
-    ''' <summary>
-    ''' Defaults to 1/1/1900, the same value as ZENLETEC_MIN_DATE.
-    ''' </summary>
-    Private mvarNgayThang As Date = #1/1/1900# 'local copy
+    Private mvarNgayThang As Date = ZENLETEC_MIN_DATE 'local copy
     Public Property NgayThang() As Date
         Get
             NgayThang = mvarNgayThang
@@ -350,7 +346,7 @@ Public Class BARTranferTracer
         End Set
     End Property
 
-    Private mvarTGTN As Date = #1/1/1900# 'local copy
+    Private mvarTGTN As Date = ZENLETEC_MIN_DATE 'local copy
     Public Property TGTN() As Date
         Get
             TGTN = mvarTGTN
@@ -600,7 +596,7 @@ Public Class BARTranferTracer
                 Catch ex As Exception
                     ' When the query fails, dValue is set to the minimum date and the function
                     ' returns False.
-                    dValue = #1/1/1900#
+                    dValue = ZENLETEC_MIN_DATE
                     Return False
                 End Try
             End With
@@ -609,7 +605,7 @@ Public Class BARTranferTracer
         Catch e As Exception
             ' Only failures outside the query reach here. They set the minimum date and return
             ' False.
-            dValue = #1/1/1900#
+            dValue = ZENLETEC_MIN_DATE
             GetLastTransfer = False
         End Try
     End Function
