@@ -727,7 +727,6 @@ Public Class BARAcountName
     Public Overloads Overrides Function Delete() As Boolean
         Dim mySqlConnect As New SqlClient.SqlCommand
         If mvarID = 0 Then Return True
-        mySqlConnect = New SqlClient.SqlCommand
         mySqlConnect.CommandText = Me.TableName & "_Delete"
         mySqlConnect.Connection = Me.DBWork
         mySqlConnect.CommandType = CommandType.StoredProcedure
@@ -763,7 +762,6 @@ Public Class BARAcountName
     Public Overloads Overrides Function Delete(ByRef IsAccess As Boolean) As Boolean
         Dim myOleDbConnect As New OleDbCommand
         If mvarID = 0 Then Return True
-        myOleDbConnect = New OleDbCommand
         myOleDbConnect.CommandText = Me.TableName & "_Delete"
         myOleDbConnect.Connection = Me.ACCWork
         myOleDbConnect.CommandType = CommandType.StoredProcedure
@@ -785,7 +783,6 @@ Public Class BARAcountName
     Public Function DeleteByParent() As Boolean
         Dim mySqlConnect As New SqlClient.SqlCommand
         If mvarParent = 0 Then Return True
-        mySqlConnect = New SqlClient.SqlCommand
         mySqlConnect.CommandText = Me.TableName & "_Delete_ByParent"
         mySqlConnect.Connection = Me.DBWork
         mySqlConnect.CommandType = CommandType.StoredProcedure
@@ -806,7 +803,6 @@ Public Class BARAcountName
     Public Function DeleteByParent(ByRef IsAccess As Boolean) As Boolean
         Dim myOleDbConnect As New OleDbCommand
         If mvarParent = 0 Then Return True
-        myOleDbConnect = New OleDbCommand
         myOleDbConnect.CommandText = Me.TableName & "_Delete_ByParent"
         myOleDbConnect.Connection = Me.ACCWork
         myOleDbConnect.CommandType = CommandType.StoredProcedure

@@ -609,7 +609,7 @@ Public Class BARColDetails
     Default Public ReadOnly Property Item(ByVal vntIndexKey As Object) As AccountReceivable.BARDetails
         Get
             Try
-                Item = CType(mCol.Item(vntIndexKey), BARDetails)
+                Item = mCol.Item(vntIndexKey)
             Catch ex As Exception
                 MessageBox.Show(ex.Message)
             End Try

@@ -966,7 +966,6 @@ Public Class BARDetails
         Dim myCommand As New SqlCommand
         ' A row with ID 0 was never stored, so True is returned without touching the database.
         If mvarID <> 0 Then
-            myCommand = New SqlCommand
             myCommand.CommandText = TableName & "_Delete"
             myCommand.Connection = Me.DBWork
             myCommand.CommandType = CommandType.StoredProcedure
@@ -1006,7 +1005,6 @@ Public Class BARDetails
         ' A row with ID 0 returns True without a call. The Access path writes no action log
         ' entry.
         If mvarID <> 0 Then
-            myCommand = New System.Data.OleDb.OleDbCommand
             myCommand.CommandText = TableName & "_Delete"
             myCommand.Connection = Me.ACCWork
             myCommand.CommandType = CommandType.StoredProcedure
@@ -1029,7 +1027,6 @@ Public Class BARDetails
         ' A Parent of 0 skips the call. The procedure is given only mvarParent. It
         ' removes whatever the _Delete_ByParent procedure matches for that parent.
         If mvarParent <> 0 Then
-            myCommand = New SqlCommand
             myCommand.CommandText = TableName & "_Delete_ByParent"
             myCommand.Connection = Me.DBWork
             myCommand.CommandType = CommandType.StoredProcedure
@@ -1051,7 +1048,6 @@ Public Class BARDetails
         ' A Parent of 0 skips the call; the rows removed are chosen by mvarParent on
         ' the Access connection.
         If mvarParent <> 0 Then
-            myCommand = New System.Data.OleDb.OleDbCommand
             myCommand.CommandText = TableName & "_Delete_ByParent"
             myCommand.Connection = Me.ACCWork
             myCommand.CommandType = CommandType.StoredProcedure

@@ -377,7 +377,7 @@ Public Class BARTranferTracer
             ' Count + 1 cells, for example 3 columns gives text and 3 subitems. A ListViewItem is
             ' filled in place.
             If TypeOf (Lv) Is ListView Then
-                myListView = CType(Lv, ListView)
+                myListView = Lv
                 With myListView
                     it = .Items.Add("")
                     For ColIndex = 1 To .Columns.Count
@@ -386,7 +386,7 @@ Public Class BARTranferTracer
 
                 End With
             Else
-                it = CType(Lv, ListViewItem)
+                it = Lv
                 myListView = it.ListView
             End If
 
@@ -421,7 +421,7 @@ Public Class BARTranferTracer
             Dim it As ListViewItem
             If TypeOf (Lv) Is ListView Then
 
-                myListView = CType(Lv, ListView)
+                myListView = Lv
                 With myListView
                     ' nPos must be an existing index. Otherwise the exception is shown and the
                     ' result is False.
@@ -429,7 +429,7 @@ Public Class BARTranferTracer
 
                 End With
             Else
-                it = CType(Lv, ListViewItem)
+                it = Lv
                 myListView = it.ListView
             End If
 
@@ -485,7 +485,6 @@ Public Class BARTranferTracer
             Delete = True
             Exit Function
         End If
-        myCom = New SqlClient.SqlCommand
         myCom.CommandText = TableName & "_Delete"
         myCom.Connection = DBWork
         myCom.CommandType = CommandType.StoredProcedure
@@ -506,7 +505,6 @@ Public Class BARTranferTracer
             Delete = True
             Exit Function
         End If
-        myCom = New OleDb.OleDbCommand
 
         myCom.CommandText = TableName & "_Delete"
         myCom.Connection = ACCWork
@@ -533,7 +531,6 @@ Public Class BARTranferTracer
             DeleteByParent = True
             Exit Function
         End If
-        myCom = New SqlClient.SqlCommand
         ' Removes every row sharing this entry's Parent, not just this entry.
         myCom.CommandText = TableName & "_Delete_ByParent"
         myCom.Connection = DBWork
@@ -555,7 +552,6 @@ Public Class BARTranferTracer
             DeleteByParent = True
             Exit Function
         End If
-        myCom = New OleDb.OleDbCommand
         myCom.CommandText = TableName & "_Delete_ByParent"
         myCom.Connection = ACCWork
         myCom.CommandType = CommandType.StoredProcedure
@@ -590,7 +586,7 @@ Public Class BARTranferTracer
                     ' A NULL result, meaning no transfer, leaves dValue as the caller passed it.
                     ' Callers should set a default first.
                     If Not IsDBNull(myVal) Then
-                        dValue = CDate(myVal)
+                        dValue = myVal
                     End If
 
                 Catch ex As Exception
