@@ -474,12 +474,10 @@ Public Class BARAcountName
     Public Overloads Overrides Function Load() As Boolean
         Dim mySqlConnect As New SqlClient.SqlCommand
         Try
-            Dim strProc As String
             Dim myReader As SqlClient.SqlDataReader
             ' Procedure names are built from TableName. For example, the default table gives
             ' "DATA_ARAcountName_Load".
-            strProc = Me.TableName & "_Load"
-            mySqlConnect.CommandText = strProc
+            mySqlConnect.CommandText = Me.TableName & "_Load"
             mySqlConnect.Connection = Me.DBWork
             mySqlConnect.Parameters.AddWithValue("@mvarID", mvarID)
             mySqlConnect.CommandType = CommandType.StoredProcedure
@@ -497,10 +495,8 @@ Public Class BARAcountName
         Dim myOleDbConnect As New OleDbCommand
         Try
 
-            Dim strProc As String
             Dim myOleDbReader As OleDbDataReader
-            strProc = Me.TableName & "_Load"
-            myOleDbConnect.CommandText = strProc
+            myOleDbConnect.CommandText = Me.TableName & "_Load"
             myOleDbConnect.Connection = Me.ACCWork
             myOleDbConnect.Parameters.AddWithValue("@mvarID", mvarID)
             myOleDbConnect.CommandType = CommandType.StoredProcedure
@@ -849,9 +845,7 @@ Public Class BARAcountName
     Public Shared Function CheckExistsByParentMe(ByRef DBW As Data.SqlClient.SqlConnection, ByVal nParentMe As Integer) As Integer
         Dim myDBWCommand As New Data.SqlClient.SqlCommand
         Try
-            Dim strProc As String
-            strProc = "DATA_ARAcountName_Check_ByParentMe"
-            myDBWCommand.CommandText = strProc
+            myDBWCommand.CommandText = "DATA_ARAcountName_Check_ByParentMe"
             myDBWCommand.Connection = DBW
             myDBWCommand.Parameters.AddWithValue("@mvarParentMe", nParentMe)
             myDBWCommand.CommandType = CommandType.StoredProcedure
@@ -870,9 +864,7 @@ Public Class BARAcountName
     Public Shared Function CheckStatus(ByRef DBW As Data.SqlClient.SqlConnection, ByVal nParentMe As Integer) As TypeStatus
         Dim myDBWCommand As New Data.SqlClient.SqlCommand
         Try
-            Dim strProc As String
-            strProc = "DATA_ARAcountName_CheckStaus_ByParentMe"
-            myDBWCommand.CommandText = strProc
+            myDBWCommand.CommandText = "DATA_ARAcountName_CheckStaus_ByParentMe"
             myDBWCommand.Connection = DBW
             myDBWCommand.Parameters.AddWithValue("@mvarParentMe", nParentMe)
             myDBWCommand.CommandType = CommandType.StoredProcedure
@@ -903,9 +895,7 @@ Public Class BARAcountName
     Public Shared Function GetBalance(ByRef DBW As Data.SqlClient.SqlConnection, ByVal nIDComAgent As Integer) As Double
         Dim myDBWCommand As New Data.SqlClient.SqlCommand
         Try
-            Dim strProc As String
-            strProc = "DATA_ARAcountName_GetBalance_ByParentMe"
-            myDBWCommand.CommandText = strProc
+            myDBWCommand.CommandText = "DATA_ARAcountName_GetBalance_ByParentMe"
             myDBWCommand.Connection = DBW
             myDBWCommand.Parameters.AddWithValue("@mvarParentMe", nIDComAgent)
             myDBWCommand.CommandType = CommandType.StoredProcedure

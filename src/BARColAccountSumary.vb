@@ -148,12 +148,10 @@ Public Class BARColAccountSumary
             Optional ByRef prg As Object = Nothing) As Boolean
         Dim mCmd As New SqlCommand
         Dim rs As SqlDataReader
-        Dim strSQL As String
         Dim obj As Object, mObj As BARAccountSumary
         Dim ArrRows As ArrayList, mrow() As Object
         Try
-            strSQL = "AR_AccountSummary_ByAccountID"
-            mCmd.CommandText = strSQL
+            mCmd.CommandText = "AR_AccountSummary_ByAccountID"
             mCmd.Connection = DBWork
             mCmd.Parameters.AddWithValue("@mvarID", nAccountID)
             mCmd.CommandType = CommandType.StoredProcedure
@@ -211,12 +209,10 @@ Public Class BARColAccountSumary
                    Optional ByRef prg As Object = Nothing) As Boolean
         Dim mCmd As New SqlCommand
         Dim rs As SqlDataReader
-        Dim strSQL As String
         Dim obj As Object, mObj As BARAccountSumary
         Dim ArrRows As ArrayList, mrow() As Object
         Try
-            strSQL = "AR_AccountSummary_LikeAccountName"
-            mCmd.CommandText = strSQL
+            mCmd.CommandText = "AR_AccountSummary_LikeAccountName"
             mCmd.Connection = DBWork
             mCmd.Parameters.AddWithValue("@mvarAccountName", sAccountName)
             mCmd.Parameters.AddWithValue("@mvarBalance", dBalance)
@@ -265,12 +261,10 @@ Public Class BARColAccountSumary
                   Optional ByRef prg As Object = Nothing) As Boolean
         Dim mCmd As New SqlCommand
         Dim rs As SqlDataReader
-        Dim strSQL As String
         Dim obj As Object, mObj As BARAccountSumary
         Dim ArrRows As ArrayList, mrow() As Object
         Try
-            strSQL = "AR_AccountSummary_ByAccountName"
-            mCmd.CommandText = strSQL
+            mCmd.CommandText = "AR_AccountSummary_ByAccountName"
             mCmd.Connection = DBWork
             mCmd.Parameters.AddWithValue("@mvarAccountName", sAccountName)
             mCmd.Parameters.AddWithValue("@mvarBalance", dBalance)
@@ -319,12 +313,10 @@ Public Class BARColAccountSumary
                   Optional ByRef prg As Object = Nothing) As Boolean
         Dim mCmd As New SqlCommand
         Dim rs As SqlDataReader
-        Dim strSQL As String
         Dim obj As Object, mObj As BARAccountSumary
         Dim ArrRows As ArrayList, mrow() As Object
         Try
-            strSQL = "AR_AccountSummary_ByAccountType"
-            mCmd.CommandText = strSQL
+            mCmd.CommandText = "AR_AccountSummary_ByAccountType"
             mCmd.Connection = DBWork
             mCmd.Parameters.AddWithValue("@mvarAccountType", nAccountType)
             mCmd.Parameters.AddWithValue("@mvarBalance", dBalance)
@@ -373,12 +365,10 @@ Public Class BARColAccountSumary
           Optional ByRef prg As Object = Nothing) As Boolean
         Dim mCmd As New SqlCommand
         Dim rs As SqlDataReader
-        Dim strSQL As String
         Dim obj As Object, mObj As BARAccountSumary
         Dim ArrRows As ArrayList, mrow() As Object
         Try
-            strSQL = "AR_AccountSummary_LikeAccountNumber"
-            mCmd.CommandText = strSQL
+            mCmd.CommandText = "AR_AccountSummary_LikeAccountNumber"
             mCmd.Connection = DBWork
             mCmd.Parameters.AddWithValue("@mvarAccountNumber", sAccountNumber)
             mCmd.Parameters.AddWithValue("@mvarBalance", dBalance)
@@ -427,12 +417,10 @@ Public Class BARColAccountSumary
          Optional ByRef prg As Object = Nothing) As Boolean
         Dim mCmd As New SqlCommand
         Dim rs As SqlDataReader
-        Dim strSQL As String
         Dim obj As Object, mObj As BARAccountSumary
         Dim ArrRows As ArrayList, mrow() As Object
         Try
-            strSQL = "AR_AccountSummary_ByAccountNumber"
-            mCmd.CommandText = strSQL
+            mCmd.CommandText = "AR_AccountSummary_ByAccountNumber"
             mCmd.Connection = DBWork
             mCmd.Parameters.AddWithValue("@mvarAccountNumber", sAccountNumber)
             mCmd.Parameters.AddWithValue("@mvarBalance", dBalance)
@@ -479,12 +467,10 @@ Public Class BARColAccountSumary
     Public Function LoadAll(Optional ByRef prg As Object = Nothing) As Boolean
         Dim mCmd As New SqlCommand
         Dim rs As SqlDataReader
-        Dim strSQL As String
         Dim obj As Object, mObj As BARAccountSumary
         Dim ArrRows As ArrayList, mrow() As Object
         Try
-            strSQL = "AR_AccountSummary_All"
-            mCmd.CommandText = strSQL
+            mCmd.CommandText = "AR_AccountSummary_All"
             mCmd.Connection = DBWork
             mCmd.CommandType = CommandType.StoredProcedure
             rs = mCmd.ExecuteReader()
@@ -528,13 +514,11 @@ Public Class BARColAccountSumary
     Public Function LoadAll(ByVal dBalance As Double, Optional ByRef prg As Object = Nothing) As Boolean
         Dim mCmd As New SqlCommand
         Dim rs As SqlDataReader
-        Dim strSQL As String
         Dim obj As Object, mObj As BARAccountSumary
         Dim ArrRows As ArrayList, mrow() As Object
         Try
-            strSQL = "AR_AccountSummary_All"
             mCmd.Parameters.AddWithValue("@mvarBalance", dBalance)
-            mCmd.CommandText = strSQL
+            mCmd.CommandText = "AR_AccountSummary_All"
             mCmd.Connection = DBWork
             mCmd.CommandType = CommandType.StoredProcedure
             rs = mCmd.ExecuteReader()
@@ -678,7 +662,7 @@ Public Class BARColAccountSumary
     End Sub
 
     ''' <summary>
-    ''' TableName set here is what the 11-column GetObject copies onto each entry.
+    ''' TableName set here is what the Access GetObject copies onto each entry.
     ''' </summary>
     Public Sub New(ByVal Table As String)
         MyBase.New()

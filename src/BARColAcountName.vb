@@ -205,8 +205,7 @@ Public Class BARColAcountName
         Dim obj As BARAcountName
         Dim Row As Object
         Try
-            Dim CmdText As String = TableName & "_Load_All"
-            mCmd.CommandText = CmdText
+            mCmd.CommandText = TableName & "_Load_All"
             mCmd.Connection = DBWork
             mCmd.CommandType = CommandType.StoredProcedure
             Reader = mCmd.ExecuteReader
@@ -247,8 +246,7 @@ Public Class BARColAcountName
         Dim obj As BARAcountName
         Dim Row As Object
         Try
-            Dim CmdText As String = TableName & "_Load_All"
-            mCmd.CommandText = CmdText
+            mCmd.CommandText = TableName & "_Load_All"
             mCmd.Connection = ACCWork
             mCmd.CommandType = CommandType.StoredProcedure
             Reader = mCmd.ExecuteReader
@@ -296,8 +294,7 @@ Public Class BARColAcountName
         Dim obj As BARAcountName
         Dim Row As Object
         Try
-            Dim CmdText As String = TableName & "_Load_ByParent"
-            mCmd.CommandText = CmdText
+            mCmd.CommandText = TableName & "_Load_ByParent"
             mCmd.Connection = DBWork
             mCmd.Parameters.AddWithValue("@mvarParent", Parent)
             mCmd.CommandType = CommandType.StoredProcedure
@@ -332,8 +329,7 @@ Public Class BARColAcountName
         Dim obj As BARAcountName
         Dim Row As Object
         Try
-            Dim CmdText As String = TableName & "_Load_ByParent"
-            mCmd.CommandText = CmdText
+            mCmd.CommandText = TableName & "_Load_ByParent"
             mCmd.Connection = ACCWork
             mCmd.Parameters.AddWithValue("@mvarParent", Parent)
             mCmd.CommandType = CommandType.StoredProcedure

@@ -225,7 +225,6 @@ Public Class BARColDetails
     Public Function LoadAll(Optional ByRef prg As Object = Nothing) As Boolean
         Dim cmdTemp As New SqlClient.SqlCommand
         Dim drTemp As SqlClient.SqlDataReader
-        Dim SQLString As String
 
         Dim mRow As Object
         Dim mData As System.Collections.ArrayList
@@ -234,10 +233,9 @@ Public Class BARColDetails
         Try
             ' The procedure name follows TableName, so the default "DATA_ARDetails" calls
             ' DATA_ARDetails_Load_All.
-            SQLString = Me.TableName & "_Load_All"
 
 
-            cmdTemp.CommandText = SQLString
+            cmdTemp.CommandText = Me.TableName & "_Load_All"
             cmdTemp.Connection = Me.DBWork
             cmdTemp.CommandType = CommandType.StoredProcedure
 
@@ -285,7 +283,6 @@ Public Class BARColDetails
                                     Optional ByRef prg As Object = Nothing) As Boolean
         Dim cmdTemp As New SqlClient.SqlCommand
         Dim drTemp As SqlClient.SqlDataReader
-        Dim SQLString As String
 
         Dim mRow As Object
         Dim mData As System.Collections.ArrayList
@@ -293,10 +290,9 @@ Public Class BARColDetails
         Dim mObj As BARDetails
         Try
             ' This name is fixed. The dates go to the procedure as given, defaulting to 1/1/1900.
-            SQLString = "AR_Details_ImportFromFO"
 
 
-            cmdTemp.CommandText = SQLString
+            cmdTemp.CommandText = "AR_Details_ImportFromFO"
             cmdTemp.Connection = Me.DBWork
             cmdTemp.CommandType = CommandType.StoredProcedure
             cmdTemp.Parameters.AddWithValue("@mvarNgayDau", dNgayDau)
@@ -353,7 +349,6 @@ Public Class BARColDetails
     Public Function LoadByAccountName(ByRef nIDAccount As Integer, Optional ByRef prg As Object = Nothing) As Boolean
         Dim cmdTemp As New SqlClient.SqlCommand
         Dim drTemp As SqlClient.SqlDataReader
-        Dim SQLString As String
 
         Dim mRow As Object
         Dim mData As System.Collections.ArrayList
@@ -361,10 +356,9 @@ Public Class BARColDetails
         Dim mObj As BARDetails
         Try
             ' This name is fixed and does not follow TableName.
-            SQLString = "DATA_ARDetails_Load_ByAccountName"
 
 
-            cmdTemp.CommandText = SQLString
+            cmdTemp.CommandText = "DATA_ARDetails_Load_ByAccountName"
             cmdTemp.Connection = Me.DBWork
             cmdTemp.Parameters.AddWithValue("@mvarAccountName", nIDAccount)
             cmdTemp.CommandType = CommandType.StoredProcedure
@@ -404,17 +398,15 @@ Public Class BARColDetails
     Public Function LoadByParent(ByRef Parent As Integer, Optional ByRef prg As Object = Nothing) As Boolean
         Dim cmdTemp As New SqlClient.SqlCommand
         Dim drTemp As SqlClient.SqlDataReader
-        Dim SQLString As String
 
         Dim mRow As Object
         Dim mData As System.Collections.ArrayList
 
         Dim mObj As BARDetails
         Try
-            SQLString = Me.TableName & "_Load_ByParent"
 
 
-            cmdTemp.CommandText = SQLString
+            cmdTemp.CommandText = Me.TableName & "_Load_ByParent"
             cmdTemp.Connection = Me.DBWork
             cmdTemp.Parameters.AddWithValue("@mvarParent", Parent)
             cmdTemp.CommandType = CommandType.StoredProcedure
@@ -457,7 +449,6 @@ Public Class BARColDetails
                                     Optional ByRef prg As Object = Nothing) As Boolean
         Dim cmdTemp As New SqlClient.SqlCommand
         Dim drTemp As SqlClient.SqlDataReader
-        Dim SQLString As String
 
         Dim mRow As Object
         Dim mData As System.Collections.ArrayList
@@ -465,9 +456,8 @@ Public Class BARColDetails
         Dim mObj As BARDetails
         Try
             ' This name is fixed and does not follow TableName.
-            SQLString = "DATA_ARDetails_Load_ByNgayThangAccountName"
 
-            cmdTemp.CommandText = SQLString
+            cmdTemp.CommandText = "DATA_ARDetails_Load_ByNgayThangAccountName"
             cmdTemp.Connection = Me.DBWork
             cmdTemp.Parameters.AddWithValue("@mvarNgayDau", NgayDau)
             cmdTemp.Parameters.AddWithValue("@mvarNgayCuoi", NgayCuoi)
@@ -511,17 +501,15 @@ Public Class BARColDetails
                                     Optional ByRef prg As Object = Nothing) As Boolean
         Dim cmdTemp As New SqlClient.SqlCommand
         Dim drTemp As SqlClient.SqlDataReader
-        Dim SQLString As String
 
         Dim mRow As Object
         Dim mData As System.Collections.ArrayList
 
         Dim mObj As BARDetails
         Try
-            SQLString = Me.TableName & "_Load_ByNgayThang"
 
 
-            cmdTemp.CommandText = SQLString
+            cmdTemp.CommandText = Me.TableName & "_Load_ByNgayThang"
             cmdTemp.Connection = Me.DBWork
             cmdTemp.Parameters.AddWithValue("@mvarNgayDau", NgayDau)
             cmdTemp.Parameters.AddWithValue("@mvarNgayCuoi", NgayCuoi)

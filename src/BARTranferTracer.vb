@@ -108,12 +108,10 @@ Public Class BARTranferTracer
     Public Overrides Function Load() As Boolean
         Dim cm As New SqlClient.SqlCommand
         Dim myReader As SqlClient.SqlDataReader
-        Dim mySQL As String
         Try
 
-            mySQL = TableName & "_Load"
             With cm
-                .CommandText = mySQL
+                .CommandText = TableName & "_Load"
                 .Connection = DBWork
                 .Parameters.AddWithValue("@mvarID", mvarID)
                 .CommandType = CommandType.StoredProcedure
@@ -135,12 +133,10 @@ Public Class BARTranferTracer
         Dim cm As New OleDb.OleDbCommand
 
         Dim myReader As OleDb.OleDbDataReader
-        Dim mySQL As String
         Try
 
-            mySQL = TableName & "_Load"
             With cm
-                .CommandText = mySQL
+                .CommandText = TableName & "_Load"
                 .Connection = ACCWork
                 .Parameters.AddWithValue("@mvarID", mvarID)
                 .CommandType = CommandType.StoredProcedure
@@ -571,14 +567,12 @@ Public Class BARTranferTracer
     ''' Shared and bound to the fixed table name, so it ignores a table passed to the constructor.
     ''' </summary>
     Public Shared Function GetLastTransfer(ByRef DBW As SqlClient.SqlConnection, ByRef dValue As Date) As Boolean
-        Dim mySQL As String
         Dim myCom As New SqlClient.SqlCommand
         Dim myVal As Object
         Try
 
-            mySQL = "DATA_ARTranferTracer_LastTransfer"
             With myCom
-                .CommandText = mySQL
+                .CommandText = "DATA_ARTranferTracer_LastTransfer"
                 .Connection = DBW
                 .CommandType = CommandType.StoredProcedure
                 Try
