@@ -1,7 +1,5 @@
 ' Stand-in for the maker's BLData60 library (base data classes and the catalog index), which
 ' can't be had. Only the members that AccountReceivable calls are here.
-Imports System.Data.OleDb
-Imports System.Data.SqlClient
 
 Namespace BLData60
     Public Class BNHEnumData

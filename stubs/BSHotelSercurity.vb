@@ -1,6 +1,5 @@
 ' Stand-in for the maker's BSHotelSercurity library (action log and server date), which can't be
 ' had. Only the members that AccountReceivable calls are here.
-Imports System.Data.SqlClient
 
 Namespace BSHotelSercurity
     Public Enum CodeOfActionLogging

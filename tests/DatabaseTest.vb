@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>

@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 ''' <summary>The rules that need no database: keying, positions, display columns and amounts.</summary>
 Public Class ListTests
     Inherits DialogTest

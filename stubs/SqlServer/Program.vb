@@ -2,9 +2,6 @@
 ' call runs as the PostgreSQL function of the same name, a SQL batch runs as it is, and transaction
 ' requests run BEGIN, COMMIT and ROLLBACK, all on one PostgreSQL connection per client connection.
 '   SqlServerStandIn <port> <PostgreSQL connection string>
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Threading
 
 Module Program
     Sub Main(ByVal args As String())

@@ -1,7 +1,5 @@
 ' Stand-in for SQL Server: one client connection. Reads TDS messages, hands the work to PostgreSQL
 ' and writes the answers as TDS tokens.
-Imports System.Net.Sockets
-Imports System.Text.RegularExpressions
 
 Public Class TdsSession
     Private Const PacketSize As Integer = 4096
